@@ -1,26 +1,9 @@
 Imports System.Runtime.InteropServices
 Imports Grasshopper.Kernel
 
-Public Class VectorComponentsInfo
+Partial Public Class VectorComponentsInfo
   Inherits GH_AssemblyInfo
 
-  Public Overrides ReadOnly Property Name As String
-    Get
-      Return "Vector Components"
-    End Get
-  End Property
-  Public Overrides ReadOnly Property Icon As System.Drawing.Bitmap
-    Get
-      ' Return a 24x24 pixel bitmap to represent this GHA library.
-      Return My.Resources.VectorComponentsLibrary
-    End Get
-  End Property
-  Public Overrides ReadOnly Property Description As String
-    Get
-      ' Return a short string describing the purpose of this GHA library.
-      Return "Provides components for point, vector and plane operations"
-    End Get
-  End Property
   Public Overrides ReadOnly Property License As Grasshopper.Kernel.GH_LibraryLicense
     Get
       Return GH_LibraryLicense.developer

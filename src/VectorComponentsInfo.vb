@@ -6,7 +6,7 @@ Imports Grasshopper.Kernel
 ''' Identifies the library to Grasshopper. The components themselves choose the "Vector" tab in
 ''' their own constructors.
 ''' </summary>
-Public Class VectorComponentsInfo
+Partial Public Class VectorComponentsInfo
 	Inherits GH_AssemblyInfo
 	Public Overrides ReadOnly Property Name As String
 		Get

@@ -1,0 +1,188 @@
+' The start: loads the VectorComponents library as the host does, lists it, or places one component,
+' feeds its inputs from text, solves it and prints its outputs and runtime messages.
+Imports System.Drawing
+Imports System.IO
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports GH_IO.Serialization
+Imports Grasshopper.Kernel
+Imports Grasshopper.Kernel.Data
+Imports Grasshopper.Kernel.Types
+
+Public Module Program
+  Public Function Main(args As String()) As Integer
+    Dim output As New StringWriter()
+    Dim code As Integer = Runner.Run(args, output)
+    Console.Write(output.ToString())
+    Return code
+  End Function
+End Module
+
+Public Module Runner
+  Private Const Usage As String = "Usage: Example [""<component name, nickname or class>"" [Input=value ...] [--init CODE] [--menu ""Item""] [--save FILE] [--open FILE]]"
+
+  ''' <summary>The library as the host finds it: its info and every object type it can place.</summary>
+  Public Function LoadLibrary(ByRef info As GH_AssemblyInfo) As List(Of Type)
+    Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "VectorComponents.dll"))
+    Dim types As Type() = asm.GetExportedTypes()
+    info = types.Where(Function(t) GetType(GH_AssemblyInfo).IsAssignableFrom(t) AndAlso Not t.IsAbstract).Select(Function(t) CType(Activator.CreateInstance(t), GH_AssemblyInfo)).FirstOrDefault()
+    Return types.Where(Function(t) Not t.IsAbstract AndAlso t.GetConstructor(Type.EmptyTypes) IsNot Nothing AndAlso
+                         GetType(GH_DocumentObject).IsAssignableFrom(t)).ToList()
+  End Function
+
+  Public Function Run(args As String(), out As TextWriter) As Integer
+    Dim info As GH_AssemblyInfo = Nothing
+    Dim types As List(Of Type) = LoadLibrary(info)
+    If args.Length = 0 Then
+      out.WriteLine("{0}: {1}", info.Name, info.Description)
+      out.WriteLine("Licence {0}, version {1}, id {2}, by {3} ({4})", info.License, info.Version, info.Id, info.AuthorName, info.AuthorContact)
+      For Each t As Type In types
+        Dim obj As GH_DocumentObject = CType(Activator.CreateInstance(t), GH_DocumentObject)
+        Dim icon As Bitmap = obj.Icon_24x24
+        out.WriteLine("{0} ({1}) [{2}/{3}] {4}{5}, icon {6}", obj.Name, obj.NickName, obj.Category, obj.SubCategory, obj.Exposure,
+                      If(obj.Exposure = GH_Exposure.hidden, " (obsolete)", ""), If(icon Is Nothing, "none", icon.Width & "x" & icon.Height))
+        Dim comp As GH_Component = TryCast(obj, GH_Component)
+        If comp Is Nothing Then Continue For
+        out.WriteLine("  in:  " & String.Join(", ", comp.Params.Input.Select(Function(p) Describe(p))))
+        out.WriteLine("  out: " & String.Join(", ", comp.Params.Output.Select(Function(p) Describe(p))))
+      Next
+      Return 0
+    End If
+
+    Dim type As Type = FindType(types, args(0))
+    If type Is Nothing Then
+      out.WriteLine("No component named '{0}'. {1}", args(0), Usage)
+      Return 2
+    End If
+    Dim component As GH_Component = CType(Activator.CreateInstance(type), GH_Component)
+    Dim doc As New GH_Document()
+    doc.AddObject(component, False)
+
+    Dim inputs As New List(Of KeyValuePair(Of String, String))
+    Dim menus As New List(Of String)
+    Dim saveFile As String = Nothing
+    Dim i As Integer = 1
+    While i < args.Length
+      Dim a As String = args(i)
+      Select Case a
+        Case "--init" : i += 1 : CType(component, IGH_InitCodeAware).SetInitCode(args(i))
+        Case "--menu" : i += 1 : menus.Add(args(i))
+        Case "--save" : i += 1 : saveFile = args(i)
+        Case "--open"
+          i += 1
+          Dim archive As New GH_Archive()
+          If Not archive.ReadFromFile(args(i)) Then out.WriteLine("Cannot read '{0}'", args(i)) : Return 2
+          component.Read(archive.GetRootNode())
+        Case Else
+          Dim eq As Integer = a.IndexOf("="c)
+          If eq <= 0 Then out.WriteLine(Usage) : Return 2
+          inputs.Add(New KeyValuePair(Of String, String)(a.Substring(0, eq), a.Substring(eq + 1)))
+      End Select
+      i += 1
+    End While
+
+    For Each group As IGrouping(Of String, String) In inputs.GroupBy(Function(kv) kv.Key, Function(kv) kv.Value)
+      Dim param As IGH_Param = FindParam(component.Params.Input, group.Key)
+      If param Is Nothing Then out.WriteLine("No input named '{0}'", group.Key) : Return 2
+      Try
+        param.PersistentGoo.Clear()
+        For Each branch In group.Select(Function(v) SplitPath(v)).GroupBy(Function(pv) pv.Key.ToString())
+          param.SetPersistentGoo(branch.Select(Function(pv) CObj(pv.Value)), branch.First().Key)
+        Next
+      Catch ex As InvalidCastException
+        out.WriteLine("Input {0}: cannot read '{1}' as {2}", group.Key, String.Join(" ", group), param.Type.Name)
+        Return 2
+      End Try
+    Next
+
+    For Each m As String In menus
+      Dim err As String = ClickMenu(component, m)
+      If err IsNot Nothing Then out.WriteLine(err) : Return 2
+    Next
+
+    doc.NewSolution(False)
+    PrintResults(component, out)
+
+    If saveFile IsNot Nothing Then
+      Dim archive As New GH_Archive()
+      component.Write(archive.GetRootNode())
+      archive.WriteToFile(saveFile, True, False)
+      out.WriteLine("Saved to " & saveFile)
+    End If
+    Return 0
+  End Function
+
+  Private Function Describe(p As IGH_Param) As String
+    Return String.Format("{0} ({1}, {2} {3}{4})", p.NickName, p.Name, p.Access, p.Type.Name, If(p.Optional, ", optional", ""))
+  End Function
+
+  Private Function FindType(types As List(Of Type), name As String) As Type
+    Dim byClass As Type = types.FirstOrDefault(Function(t) String.Equals(t.Name, name, StringComparison.OrdinalIgnoreCase))
+    If byClass IsNot Nothing Then Return byClass
+    Dim matches As List(Of Type) = types.Where(Function(t)
+                                                 Dim o As GH_DocumentObject = CType(Activator.CreateInstance(t), GH_DocumentObject)
+                                                 Return TypeOf o Is GH_Component AndAlso (String.Equals(o.Name, name, StringComparison.OrdinalIgnoreCase) OrElse o.NickName = name)
+                                               End Function).ToList()
+    ' A current component wins over its hidden (obsolete) namesake, which stays reachable by class name.
+    Return matches.OrderBy(Function(t) If(CType(Activator.CreateInstance(t), GH_DocumentObject).Exposure = GH_Exposure.hidden, 1, 0)).FirstOrDefault()
+  End Function
+
+  Private Function FindParam(params As List(Of IGH_Param), key As String) As IGH_Param
+    Return If(params.FirstOrDefault(Function(p) p.NickName = key),
+              params.FirstOrDefault(Function(p) String.Equals(p.Name, key, StringComparison.OrdinalIgnoreCase)))
+  End Function
+
+  ''' <summary>"{0;1}value" puts the value in branch {0;1}; plain values go to {0}.</summary>
+  Private Function SplitPath(value As String) As KeyValuePair(Of GH_Path, String)
+    If value.StartsWith("{") AndAlso value.Contains("}") Then
+      Dim close As Integer = value.IndexOf("}"c)
+      Dim indices As Integer() = value.Substring(1, close - 1).Split(";"c).Select(Function(s) Integer.Parse(s)).ToArray()
+      Return New KeyValuePair(Of GH_Path, String)(New GH_Path(indices), value.Substring(close + 1))
+    End If
+    Return New KeyValuePair(Of GH_Path, String)(New GH_Path(0), value)
+  End Function
+
+  ''' <summary>Opens the context menu as a right-click does and clicks the named item ("Parent/Item");
+  ''' "Input:Item" opens the menu of that input instead of the component's.</summary>
+  Private Function ClickMenu(component As GH_Component, spec As String) As String
+    Dim menu As New ToolStripDropDown()
+    Dim colon As Integer = spec.IndexOf(":"c)
+    Dim param As IGH_Param = If(colon > 0, FindParam(component.Params.Input, spec.Substring(0, colon)), Nothing)
+    If param IsNot Nothing Then
+      param.AppendMenuItems(menu)
+      spec = spec.Substring(colon + 1)
+    Else
+      component.AppendMenuItems(menu)
+    End If
+    Dim items As ToolStripItemCollection = menu.Items
+    Dim parts As String() = spec.Split("/"c)
+    For k As Integer = 0 To parts.Length - 1
+      Dim item As ToolStripMenuItem = items.OfType(Of ToolStripMenuItem)().FirstOrDefault(Function(x) x.Text = parts(k))
+      If item Is Nothing Then Return String.Format("No menu item '{0}' (items: {1})", parts(k), String.Join(", ", items.OfType(Of ToolStripItem)().Select(Function(x) x.Text).Where(Function(x) x <> "")))
+      If k = parts.Length - 1 Then
+        If Not item.Enabled Then Return String.Format("Menu item '{0}' is disabled", parts(k))
+        item.PerformClick()
+      Else
+        items = item.DropDownItems
+      End If
+    Next
+    Return Nothing
+  End Function
+
+  Private Sub PrintResults(component As GH_Component, out As TextWriter)
+    out.WriteLine("{0} ({1})", component.Name, component.NickName)
+    If Not String.IsNullOrEmpty(component.Message) Then out.WriteLine("Message: " & component.Message)
+    For Each p As IGH_Param In component.Params.Output
+      out.WriteLine("{0} ({1}):", p.NickName, p.Name)
+      For Each path As GH_Path In p.VolatileData.Paths
+        Dim items As IList = p.VolatileData.get_Branch(path)
+        For k As Integer = 0 To items.Count - 1
+          out.WriteLine("  {0}[{1}] {2}", path, k, If(items(k) Is Nothing, "<null>", items(k).ToString()))
+        Next
+      Next
+    Next
+    For Each m As KeyValuePair(Of GH_RuntimeMessageLevel, String) In component.AllRuntimeMessages
+      out.WriteLine("{0}: {1}", m.Key, m.Value)
+    Next
+  End Sub
+End Module

@@ -1,0 +1,351 @@
+' Stand-in for Grasshopper.Kernel.Types (IGH_Goo, GH_Goo(Of T) and the goo of each data kind) and
+' Grasshopper.Kernel.GH_Convert of the Grasshopper SDK, written from the calls in src/.
+' Text forms are read by CastFrom, as the host does for text typed into a parameter.
+Imports System.Globalization
+Imports Rhino.Geometry
+
+Namespace Grasshopper.Kernel.Types
+  Public Interface IGH_Goo
+    ReadOnly Property IsValid As Boolean
+    ReadOnly Property TypeName As String
+    ReadOnly Property TypeDescription As String
+    Function Duplicate() As IGH_Goo
+    Function CastFrom(source As Object) As Boolean
+    Function CastTo(Of Q)(ByRef target As Q) As Boolean
+    Function ScriptVariable() As Object
+    Function Write(writer As GH_IWriter) As Boolean
+    Function Read(reader As GH_IReader) As Boolean
+  End Interface
+
+  Public MustInherit Class GH_Goo(Of T)
+    Implements IGH_Goo
+
+    Protected m_value As T
+
+    Public Sub New()
+    End Sub
+    Public Sub New(internal_data As T)
+      m_value = internal_data
+    End Sub
+
+    Public Overridable Property Value As T
+      Get
+        Return m_value
+      End Get
+      Set(value As T)
+        m_value = value
+      End Set
+    End Property
+    Public MustOverride ReadOnly Property IsValid As Boolean Implements IGH_Goo.IsValid
+    Public MustOverride ReadOnly Property TypeName As String Implements IGH_Goo.TypeName
+    Public MustOverride ReadOnly Property TypeDescription As String Implements IGH_Goo.TypeDescription
+    Public MustOverride Function Duplicate() As IGH_Goo Implements IGH_Goo.Duplicate
+
+    ''' <summary>Takes a T, the goo of a T, or anything GH_Convert can turn into a T (text included).</summary>
+    Public Overridable Function CastFrom(source As Object) As Boolean Implements IGH_Goo.CastFrom
+      Dim result As Object = Nothing
+      If Not GH_Convert.TryConvert(source, GetType(T), result) Then Return False
+      Value = CType(result, T)
+      Return True
+    End Function
+    Public Overridable Function CastTo(Of Q)(ByRef target As Q) As Boolean Implements IGH_Goo.CastTo
+      Dim result As Object = Nothing
+      If Not GH_Convert.TryConvert(Value, GetType(Q), result) Then Return False
+      target = CType(result, Q)
+      Return True
+    End Function
+    Public Overridable Function ScriptVariable() As Object Implements IGH_Goo.ScriptVariable
+      Return Value
+    End Function
+    Public Overridable Function Write(writer As GH_IWriter) As Boolean Implements IGH_Goo.Write
+      writer.SetString("Value", GH_Convert.ToText(Value))
+      Return True
+    End Function
+    Public Overridable Function Read(reader As GH_IReader) As Boolean Implements IGH_Goo.Read
+      Return CastFrom(reader.GetString("Value"))
+    End Function
+    Public Overrides Function ToString() As String
+      Return GH_Convert.ToText(Value)
+    End Function
+  End Class
+
+  ''' <summary>A goo for a value type or an immutable value: valid when the value is.</summary>
+  Public MustInherit Class GH_SimpleGoo(Of T)
+    Inherits GH_Goo(Of T)
+    Public Sub New()
+    End Sub
+    Public Sub New(value As T)
+      MyBase.New(value)
+    End Sub
+    Public Overrides ReadOnly Property IsValid As Boolean
+      Get
+        Return GH_Convert.IsValidValue(Value)
+      End Get
+    End Property
+    Public Overrides ReadOnly Property TypeName As String
+      Get
+        Return GetType(T).Name
+      End Get
+    End Property
+    Public Overrides ReadOnly Property TypeDescription As String
+      Get
+        Return "A " & TypeName
+      End Get
+    End Property
+    Public Overrides Function Duplicate() As IGH_Goo
+      Return CType(MemberwiseClone(), IGH_Goo)
+    End Function
+  End Class
+
+  Public Class GH_Number
+    Inherits GH_SimpleGoo(Of Double)
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Double)
+      MyBase.New(value)
+    End Sub
+  End Class
+  Public Class GH_Integer
+    Inherits GH_SimpleGoo(Of Integer)
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Integer)
+      MyBase.New(value)
+    End Sub
+  End Class
+  Public Class GH_Boolean
+    Inherits GH_SimpleGoo(Of Boolean)
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Boolean)
+      MyBase.New(value)
+    End Sub
+  End Class
+  Public Class GH_String
+    Inherits GH_SimpleGoo(Of String)
+    Public Sub New()
+    End Sub
+    Public Sub New(value As String)
+      MyBase.New(value)
+    End Sub
+  End Class
+  Public Class GH_Colour
+    Inherits GH_SimpleGoo(Of Color)
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Color)
+      MyBase.New(value)
+    End Sub
+  End Class
+  Public Class GH_Time
+    Inherits GH_SimpleGoo(Of DateTime)
+    Public Sub New()
+    End Sub
+    Public Sub New(value As DateTime)
+      MyBase.New(value)
+    End Sub
+  End Class
+  Public Class GH_Vector
+    Inherits GH_SimpleGoo(Of Vector3d)
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Vector3d)
+      MyBase.New(value)
+    End Sub
+  End Class
+  Public Class GH_Point
+    Inherits GH_SimpleGoo(Of Point3d)
+    Implements IGH_GeometricGoo
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Point3d)
+      MyBase.New(value)
+    End Sub
+  End Class
+  Public Class GH_Plane
+    Inherits GH_SimpleGoo(Of Plane)
+    Implements IGH_GeometricGoo
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Plane)
+      MyBase.New(value)
+    End Sub
+  End Class
+  Public Class GH_Line
+    Inherits GH_SimpleGoo(Of Line)
+    Implements IGH_GeometricGoo
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Line)
+      MyBase.New(value)
+    End Sub
+  End Class
+
+  ''' <summary>Goo that holds geometry.</summary>
+  Public Interface IGH_GeometricGoo
+    Inherits IGH_Goo
+  End Interface
+End Namespace
+
+Namespace Grasshopper.Kernel
+  Public Enum GH_Conversion
+    Primary
+    Secondary
+    Both
+  End Enum
+
+  ''' <summary>Conversions between data kinds and from text, as the host's parameters make them.</summary>
+  Public Class GH_Convert
+    Private Shared ReadOnly Inv As CultureInfo = CultureInfo.InvariantCulture
+
+    Public Shared Function IsValidValue(value As Object) As Boolean
+      If value Is Nothing Then Return False
+      Dim p As Reflection.PropertyInfo = value.GetType().GetProperty("IsValid")
+      If p IsNot Nothing AndAlso p.PropertyType Is GetType(Boolean) Then Return CBool(p.GetValue(value, Nothing))
+      If TypeOf value Is Double Then Return Rhino.RhinoMath.IsValidDouble(CDbl(value))
+      Return True
+    End Function
+
+    ''' <summary>A number for display: invariant, rounded to 10 decimals, no negative zero.</summary>
+    Public Shared Function Num(x As Double) As String
+      If Not Rhino.RhinoMath.IsValidDouble(x) Then Return If(Double.IsNaN(x), "NaN", If(Double.IsInfinity(x), x.ToString(Inv), "Unset"))
+      Return (Math.Round(x, 10) + 0.0).ToString("R", Inv)
+    End Function
+
+    ''' <summary>The text form of a value, which TryConvert reads back.</summary>
+    Public Shared Function ToText(value As Object) As String
+      If value Is Nothing Then Return "<null>"
+      If TypeOf value Is IGH_Goo Then Return value.ToString()
+      If TypeOf value Is Double Then Return Num(CDbl(value))
+      If TypeOf value Is Point3d Then
+        Dim p As Point3d = CType(value, Point3d)
+        Return Num(p.X) & "," & Num(p.Y) & "," & Num(p.Z)
+      End If
+      If TypeOf value Is Vector3d Then Return ToText(New Point3d(CType(value, Vector3d)))
+      If TypeOf value Is Plane Then
+        Dim pl As Plane = CType(value, Plane)
+        Return ToText(pl.Origin) & ";" & ToText(pl.XAxis) & ";" & ToText(pl.YAxis)
+      End If
+      If TypeOf value Is Line Then
+        Dim ln As Line = CType(value, Line)
+        Return ToText(ln.From) & ";" & ToText(ln.To)
+      End If
+      If TypeOf value Is Interval Then
+        Dim iv As Interval = CType(value, Interval)
+        Return Num(iv.T0) & " To " & Num(iv.T1)
+      End If
+      If TypeOf value Is Color Then
+        Dim c As Color = CType(value, Color)
+        Return If(c.A = 255, String.Format("{0},{1},{2}", c.R, c.G, c.B), String.Format("{0},{1},{2},{3}", c.R, c.G, c.B, c.A))
+      End If
+      If TypeOf value Is DateTime Then Return CType(value, DateTime).ToString("yyyy-MM-dd HH:mm:ss", Inv)
+      Return Convert.ToString(value, Inv)
+    End Function
+
+    Private Shared Function Numbers(text As String) As Double()
+      Return text.Split(","c).Select(Function(s) Double.Parse(s.Trim(), Inv)).ToArray()
+    End Function
+    Private Shared Function ParsePoint(text As String) As Point3d
+      Dim n As Double() = Numbers(text)
+      If n.Length = 2 Then Return New Point3d(n(0), n(1), 0)
+      If n.Length <> 3 Then Throw New FormatException()
+      Return New Point3d(n(0), n(1), n(2))
+    End Function
+
+    ''' <summary>Reads text into a value of the target type; throws FormatException when it can't.</summary>
+    Public Shared Function Parse(text As String, target As Type) As Object
+      text = text.Trim()
+      If target Is GetType(Double) Then
+        Select Case text.ToLowerInvariant()
+          Case "pi" : Return Math.PI
+          Case "-pi" : Return -Math.PI
+        End Select
+        Return Double.Parse(text, Inv)
+      End If
+      If target Is GetType(Integer) Then Return CInt(Math.Round(Double.Parse(text, Inv)))
+      If target Is GetType(Boolean) Then
+        Select Case text.ToLowerInvariant()
+          Case "true", "yes", "1" : Return True
+          Case "false", "no", "0" : Return False
+        End Select
+        Throw New FormatException()
+      End If
+      If target Is GetType(String) Then Return text
+      If target Is GetType(Point3d) Then Return ParsePoint(text)
+      If target Is GetType(Vector3d) Then Return New Vector3d(ParsePoint(text))
+      If target Is GetType(Plane) Then
+        Select Case text.ToUpperInvariant()
+          Case "XY" : Return Plane.WorldXY
+          Case "YZ" : Return Plane.WorldYZ
+          Case "ZX" : Return Plane.WorldZX
+        End Select
+        Dim parts As String() = text.Split(";"c)
+        Dim o As Point3d = ParsePoint(parts(0))
+        If parts.Length = 1 Then
+          Dim pl As Plane = Plane.WorldXY : pl.Origin = o : Return pl
+        End If
+        If parts.Length = 2 Then Return New Plane(o, New Vector3d(ParsePoint(parts(1))))
+        Return New Plane(o, New Vector3d(ParsePoint(parts(1))), New Vector3d(ParsePoint(parts(2))))
+      End If
+      If target Is GetType(Line) Then
+        Dim parts As String() = text.Split(";"c)
+        Return New Line(ParsePoint(parts(0)), ParsePoint(parts(1)))
+      End If
+      If target Is GetType(Interval) Then
+        Dim parts As String() = text.Split(New String() {" To ", ";"}, StringSplitOptions.None)
+        Return New Interval(Double.Parse(parts(0), Inv), Double.Parse(parts(1), Inv))
+      End If
+      If target Is GetType(Color) Then
+        If Char.IsLetter(text(0)) Then
+          Dim c As Color = Color.FromName(text)
+          If Not c.IsKnownColor Then Throw New FormatException()
+          Return c
+        End If
+        Dim n As Integer() = Numbers(text).Select(Function(d) CInt(d)).ToArray()
+        If n.Length = 4 Then Return Color.FromArgb(n(3), n(0), n(1), n(2))
+        Return Color.FromArgb(n(0), n(1), n(2))
+      End If
+      If target Is GetType(DateTime) Then Return DateTime.Parse(text, Inv, DateTimeStyles.AssumeLocal)
+      Throw New FormatException()
+    End Function
+
+    ''' <summary>Converts source (raw or goo) to the target type, the way the host's parameters cast data.</summary>
+    Public Shared Function TryConvert(source As Object, target As Type, ByRef result As Object) As Boolean
+      If TypeOf source Is IGH_Goo AndAlso Not target.IsInstanceOfType(source) Then source = CType(source, IGH_Goo).ScriptVariable()
+      If source Is Nothing Then Return False
+      If target.IsInstanceOfType(source) Then result = source : Return True
+      If TypeOf source Is String Then
+        Try
+          result = Parse(CStr(source), target)
+          Return True
+        Catch ex As Exception When TypeOf ex Is FormatException OrElse TypeOf ex Is IndexOutOfRangeException OrElse TypeOf ex Is OverflowException
+          Return False
+        End Try
+      End If
+      If target Is GetType(Double) AndAlso (TypeOf source Is Integer OrElse TypeOf source Is Boolean) Then result = CDbl(source) : Return True
+      If target Is GetType(Integer) AndAlso TypeOf source Is Double Then result = CInt(Math.Round(CDbl(source))) : Return True
+      If target Is GetType(Integer) AndAlso TypeOf source Is Boolean Then result = If(CBool(source), 1, 0) : Return True
+      If target Is GetType(Boolean) AndAlso (TypeOf source Is Integer OrElse TypeOf source Is Double) Then result = CDbl(source) <> 0 : Return True
+      If target Is GetType(String) Then result = ToText(source) : Return True
+      If target Is GetType(Vector3d) AndAlso TypeOf source Is Point3d Then result = New Vector3d(CType(source, Point3d)) : Return True
+      If target Is GetType(Point3d) AndAlso TypeOf source Is Vector3d Then result = New Point3d(CType(source, Vector3d)) : Return True
+      If target Is GetType(Point3d) AndAlso TypeOf source Is Plane Then result = CType(source, Plane).Origin : Return True
+      If target Is GetType(Plane) AndAlso TypeOf source Is Point3d Then
+        Dim pl As Plane = Plane.WorldXY : pl.Origin = CType(source, Point3d) : result = pl : Return True
+      End If
+      If target Is GetType(Color) AndAlso TypeOf source Is Integer Then result = Color.FromArgb(CInt(source)) : Return True
+      Return False
+    End Function
+
+    Public Shared Function ToInt32(data As Object, ByRef destination As Integer, conversion_level As GH_Conversion) As Boolean
+      Dim r As Object = Nothing
+      If Not TryConvert(data, GetType(Integer), r) Then Return False
+      destination = CInt(r) : Return True
+    End Function
+    Public Shared Function ToString_Primary(data As Object, ByRef destination As String) As Boolean
+      Dim r As Object = Nothing
+      If Not TryConvert(data, GetType(String), r) Then Return False
+      destination = CStr(r) : Return True
+    End Function
+  End Class
+End Namespace
