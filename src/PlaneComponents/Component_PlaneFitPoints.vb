@@ -61,6 +61,7 @@ Public Class Component_PlaneFitPoints
 
         If pts.Count = 0 Then
           AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "Insufficient points supplied")
+          Return
         End If
 
         ' A single point leaves nothing to fit. A plane parallel to WorldXY is placed at that

@@ -191,6 +191,9 @@ Namespace Grasshopper.Kernel
       Public Function AddPlaneParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
         Return Add(New Param_Plane(), name, nickname, description, access, [default])
       End Function
+      Public Function AddCurveParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
+        Return Add(New Param_Curve(), name, nickname, description, access, [default])
+      End Function
       Public Function AddLineParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
         Return Add(New Param_Line(), name, nickname, description, access, [default])
       End Function

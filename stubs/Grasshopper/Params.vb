@@ -375,6 +375,18 @@ Namespace Grasshopper.Kernel.Parameters
       MyBase.New("Plane", "Pln")
     End Sub
   End Class
+  Public Class Param_Curve
+    Inherits GH_StandardParam(Of GH_Curve)
+    Public Sub New()
+      MyBase.New("Curve", "Crv")
+    End Sub
+  End Class
+  Public Class Param_LatLonLocation
+    Inherits GH_StandardParam(Of GH_LonLatCoordinate)
+    Public Sub New()
+      MyBase.New("Location", "Loc")
+    End Sub
+  End Class
   Public Class Param_Line
     Inherits GH_StandardParam(Of GH_Line)
     Public Sub New()

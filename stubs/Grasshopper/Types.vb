@@ -58,7 +58,7 @@ Namespace Grasshopper.Kernel.Types
       Return Value
     End Function
     Public Overridable Function Write(writer As GH_IWriter) As Boolean Implements IGH_Goo.Write
-      writer.SetString("Value", GH_Convert.ToText(Value))
+      writer.SetString("Value", ToString())
       Return True
     End Function
     Public Overridable Function Read(reader As GH_IReader) As Boolean Implements IGH_Goo.Read
@@ -181,6 +181,50 @@ Namespace Grasshopper.Kernel.Types
     End Sub
   End Class
 
+  Public Class GH_Curve
+    Inherits GH_SimpleGoo(Of Curve)
+    Implements IGH_GeometricGoo
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Curve)
+      MyBase.New(value)
+    End Sub
+    Public Overrides Function Duplicate() As IGH_Goo
+      Return New GH_Curve(Value?.DuplicateCurve())
+    End Function
+  End Class
+
+  ''' <summary>A place on Earth, in degrees; its text is "latitude,longitude".</summary>
+  Public Class GH_LonLatCoordinate
+    Inherits GH_SimpleGoo(Of Point3d)
+    Public Sub New()
+    End Sub
+    Public Sub New(latitude As Double, longitude As Double)
+      MyBase.New(New Point3d(longitude, latitude, 0))
+    End Sub
+    Public ReadOnly Property Latitude As Double
+      Get
+        Return Value.Y
+      End Get
+    End Property
+    Public ReadOnly Property Longitude As Double
+      Get
+        Return Value.X
+      End Get
+    End Property
+    Public Overrides Function CastFrom(source As Object) As Boolean
+      If TypeOf source Is GH_LonLatCoordinate Then Value = CType(source, GH_LonLatCoordinate).Value : Return True
+      If Not TypeOf source Is String Then Return False
+      Dim n As Double() = CStr(source).Split(","c).Select(Function(x) Double.Parse(x.Trim(), CultureInfo.InvariantCulture)).ToArray()
+      If n.Length <> 2 Then Return False
+      Value = New Point3d(n(1), n(0), 0)
+      Return True
+    End Function
+    Public Overrides Function ToString() As String
+      Return GH_Convert.Num(Latitude) & "," & GH_Convert.Num(Longitude)
+    End Function
+  End Class
+
   ''' <summary>Goo that holds geometry.</summary>
   Public Interface IGH_GeometricGoo
     Inherits IGH_Goo
@@ -237,6 +281,10 @@ Namespace Grasshopper.Kernel
       If TypeOf value Is Color Then
         Dim c As Color = CType(value, Color)
         Return If(c.A = 255, String.Format("{0},{1},{2}", c.R, c.G, c.B), String.Format("{0},{1},{2},{3}", c.R, c.G, c.B, c.A))
+      End If
+      If TypeOf value Is Curve Then
+        Dim pl As Polyline = Nothing
+        If CType(value, Curve).TryGetPolyline(pl) Then Return value.GetType().Name & "(" & String.Join("; ", pl.Select(Function(p) ToText(p))) & ")"
       End If
       If TypeOf value Is DateTime Then Return CType(value, DateTime).ToString("yyyy-MM-dd HH:mm:ss", Inv)
       Return Convert.ToString(value, Inv)
@@ -305,7 +353,21 @@ Namespace Grasshopper.Kernel
         If n.Length = 4 Then Return Color.FromArgb(n(3), n(0), n(1), n(2))
         Return Color.FromArgb(n(0), n(1), n(2))
       End If
-      If target Is GetType(DateTime) Then Return DateTime.Parse(text, Inv, DateTimeStyles.AssumeLocal)
+      If target Is GetType(Curve) Then
+        If text.StartsWith("circle:") Then
+          Dim parts As String() = text.Substring(7).Split(";"c)
+          Return New ArcCurve(New Circle(ParsePoint(parts(0)), Double.Parse(parts(1), Inv)))
+        End If
+        If text.StartsWith("arc:") Then
+          Dim p As Point3d() = text.Substring(4).Split(";"c).Select(Function(x) ParsePoint(x)).ToArray()
+          Return New ArcCurve(New Arc(p(0), p(1), p(2)))
+        End If
+        Dim pts As Point3d() = text.Split(";"c).Select(Function(x) ParsePoint(x)).ToArray()
+        If pts.Length < 2 Then Throw New FormatException()
+        If pts.Length = 2 Then Return New LineCurve(pts(0), pts(1))
+        Return New PolylineCurve(pts)
+      End If
+      If target Is GetType(DateTime) Then Return DateTime.Parse(text, Inv, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
       Throw New FormatException()
     End Function
 
@@ -333,6 +395,13 @@ Namespace Grasshopper.Kernel
       If target Is GetType(Plane) AndAlso TypeOf source Is Point3d Then
         Dim pl As Plane = Plane.WorldXY : pl.Origin = CType(source, Point3d) : result = pl : Return True
       End If
+      If target Is GetType(Curve) Then
+        If TypeOf source Is Line Then result = New LineCurve(CType(source, Line)) : Return True
+        If TypeOf source Is Polyline Then result = New PolylineCurve(CType(source, Polyline)) : Return True
+        If TypeOf source Is Circle Then result = New ArcCurve(CType(source, Circle)) : Return True
+        If TypeOf source Is Arc Then result = New ArcCurve(CType(source, Arc)) : Return True
+      End If
+      If target Is GetType(Line) AndAlso TypeOf source Is LineCurve Then result = CType(source, LineCurve).Line : Return True
       If target Is GetType(Color) AndAlso TypeOf source Is Integer Then result = Color.FromArgb(CInt(source)) : Return True
       Return False
     End Function

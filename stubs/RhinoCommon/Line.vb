@@ -14,6 +14,11 @@ Namespace Rhino.Geometry
       Me.New(New Point3d(x0, y0, z0), New Point3d(x1, y1, z1))
     End Sub
 
+    Public Shared ReadOnly Property Unset As Line
+      Get
+        Return New Line(Point3d.Unset, Point3d.Unset)
+      End Get
+    End Property
     Public ReadOnly Property IsValid As Boolean
       Get
         Return From.IsValid AndAlso [To].IsValid AndAlso From <> [To]

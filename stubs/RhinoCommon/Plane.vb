@@ -77,7 +77,7 @@ Namespace Rhino.Geometry
     Public Function ClosestParameter(testPoint As Point3d, ByRef s As Double, ByRef t As Double) As Boolean
       Dim d As Vector3d = testPoint - Origin
       s = d * XAxis : t = d * YAxis
-      Return IsValid
+      Return IsValid AndAlso RhinoMath.IsValidDouble(s) AndAlso RhinoMath.IsValidDouble(t)
     End Function
     Public Function ClosestPoint(testPoint As Point3d) As Point3d
       Dim s, t As Double

@@ -221,14 +221,23 @@ Namespace Rhino.Geometry
       If l <= 0 Then Return False
       Return Math.Abs((Me * other) / l) <= Math.Sin(angleTolerance)
     End Function
-    ''' <summary>Sets this vector to one perpendicular to other, keeping other's length.</summary>
+    ''' <summary>Sets this vector to one perpendicular to other: the two largest components swapped, one negated, the third zero.</summary>
     Public Function PerpendicularTo(other As Vector3d) As Boolean
-      If Math.Abs(other.X) <= Math.Abs(other.Z) AndAlso Math.Abs(other.Y) <= Math.Abs(other.Z) Then
-        SetXYZ(New Vector3d(0, -other.Z, other.Y))
-      ElseIf Math.Abs(other.X) <= Math.Abs(other.Y) Then
-        SetXYZ(New Vector3d(-other.Y, other.X, 0))
-      Else
+      Dim ax As Double = Math.Abs(other.X), ay As Double = Math.Abs(other.Y), az As Double = Math.Abs(other.Z)
+      If ay > ax Then
+        If az > ay Then
+          SetXYZ(New Vector3d(0, other.Z, -other.Y))
+        ElseIf az >= ax Then
+          SetXYZ(New Vector3d(0, -other.Z, other.Y))
+        Else
+          SetXYZ(New Vector3d(other.Y, -other.X, 0))
+        End If
+      ElseIf az > ax Then
         SetXYZ(New Vector3d(other.Z, 0, -other.X))
+      ElseIf az > ay Then
+        SetXYZ(New Vector3d(-other.Z, 0, other.X))
+      Else
+        SetXYZ(New Vector3d(-other.Y, other.X, 0))
       End If
       Return Not IsZero
     End Function
