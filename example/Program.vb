@@ -19,7 +19,7 @@ Public Module Program
 End Module
 
 Public Module Runner
-  Private Const Usage As String = "Usage: Example [""<component name, nickname or class>"" [Input=value ...] [--init CODE] [--menu ""Item""] [--save FILE] [--open FILE]]"
+  Private Const Usage As String = "Usage: Example [""<component name, nickname or class>"" [Input=value ...] [--init CODE] [--menu ""Item""] [--save FILE] [--open FILE] [--upgrade]]"
 
   ''' <summary>The library as the host finds it: its info and every object type it can place.</summary>
   Public Function LoadLibrary(ByRef info As GH_AssemblyInfo) As List(Of Type)
@@ -40,11 +40,14 @@ Public Module Runner
         Dim obj As GH_DocumentObject = CType(Activator.CreateInstance(t), GH_DocumentObject)
         Dim icon As Bitmap = obj.Icon_24x24
         out.WriteLine("{0} ({1}) [{2}/{3}] {4}{5}, icon {6}", obj.Name, obj.NickName, obj.Category, obj.SubCategory, obj.Exposure,
-                      If(obj.Exposure = GH_Exposure.hidden, " (obsolete)", ""), If(icon Is Nothing, "none", icon.Width & "x" & icon.Height))
+                      If(obj.Exposure = GH_Exposure.hidden AndAlso TypeOf obj Is GH_Component, " (obsolete)", ""), If(icon Is Nothing, "none", icon.Width & "x" & icon.Height))
         Dim comp As GH_Component = TryCast(obj, GH_Component)
         If comp Is Nothing Then Continue For
         out.WriteLine("  in:  " & String.Join(", ", comp.Params.Input.Select(Function(p) Describe(p))))
         out.WriteLine("  out: " & String.Join(", ", comp.Params.Output.Select(Function(p) Describe(p))))
+      Next
+      For Each u As IGH_UpgradeObject In LoadUpgraders()
+        out.WriteLine("Upgrader {0}: {1} -> {2} ({3:yyyy-MM-dd})", u.GetType().Name, u.UpgradeFrom, u.UpgradeTo, u.Version)
       Next
       Return 0
     End If
@@ -61,6 +64,7 @@ Public Module Runner
     Dim inputs As New List(Of KeyValuePair(Of String, String))
     Dim menus As New List(Of String)
     Dim saveFile As String = Nothing
+    Dim upgrade As Boolean = False
     Dim i As Integer = 1
     While i < args.Length
       Dim a As String = args(i)
@@ -68,6 +72,7 @@ Public Module Runner
         Case "--init" : i += 1 : CType(component, IGH_InitCodeAware).SetInitCode(args(i))
         Case "--menu" : i += 1 : menus.Add(args(i))
         Case "--save" : i += 1 : saveFile = args(i)
+        Case "--upgrade" : upgrade = True
         Case "--open"
           i += 1
           Dim archive As New GH_Archive()
@@ -100,6 +105,20 @@ Public Module Runner
       If err IsNot Nothing Then out.WriteLine(err) : Return 2
     Next
 
+    If upgrade Then
+      Dim upgrader As IGH_UpgradeObject = LoadUpgraders().FirstOrDefault(Function(u) u.UpgradeFrom = component.ComponentGuid)
+      If upgrader Is Nothing Then out.WriteLine("No upgrader for {0}", type.Name) : Return 2
+      Dim before As String = DescribeInputs(component)
+      Dim replacement As GH_Component = TryCast(upgrader.Upgrade(component, doc), GH_Component)
+      If replacement Is Nothing Then out.WriteLine("The upgrader ({0}) gave nothing", upgrader.GetType().Name) : Return 2
+      out.WriteLine("Upgraded {0} ({1}) to {2} ({3}) with {4}", component.Name, type.Name, replacement.Name, replacement.GetType().Name, upgrader.GetType().Name)
+      out.WriteLine("  inputs before: " & before)
+      out.WriteLine("  inputs after:  " & DescribeInputs(replacement))
+      out.WriteLine("  outputs: {0} -> {1}", String.Join(", ", component.Params.Output.Select(Function(p) p.NickName)), String.Join(", ", replacement.Params.Output.Select(Function(p) p.NickName)))
+      out.WriteLine("  document holds: " & String.Join(", ", doc.Objects.Select(Function(o) o.Name)))
+      component = replacement
+    End If
+
     doc.NewSolution(False)
     PrintResults(component, out)
 
@@ -110,6 +129,18 @@ Public Module Runner
       out.WriteLine("Saved to " & saveFile)
     End If
     Return 0
+  End Function
+
+  Private Function LoadUpgraders() As List(Of IGH_UpgradeObject)
+    Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "VectorComponents.dll"))
+    Return asm.GetExportedTypes().Where(Function(t) GetType(IGH_UpgradeObject).IsAssignableFrom(t) AndAlso Not t.IsAbstract AndAlso t.GetConstructor(Type.EmptyTypes) IsNot Nothing).
+      Select(Function(t) CType(Activator.CreateInstance(t), IGH_UpgradeObject)).ToList()
+  End Function
+
+  ''' <summary>Each input with its wires and persistent data: "X=1".</summary>
+  Private Function DescribeInputs(component As GH_Component) As String
+    Return String.Join(" ", component.Params.Input.Select(Function(p) p.NickName & "=" &
+      If(p.SourceCount > 0, "<" & p.SourceCount & " wires>", If(p.PersistentGoo Is Nothing OrElse p.PersistentGoo.IsEmpty, "<none>", String.Join("|", p.PersistentGoo.AllData(False).Select(Function(g) If(g Is Nothing, "<null>", g.ToString())))))))
   End Function
 
   Private Function Describe(p As IGH_Param) As String

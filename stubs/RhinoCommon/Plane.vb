@@ -117,6 +117,12 @@ Namespace Rhino.Geometry
     Public Overrides Function ToString() As String
       Return String.Format("O({0}) Z({1})", Origin, ZAxis)
     End Function
+    Public Shared Operator =(a As Plane, b As Plane) As Boolean
+      Return a.Origin = b.Origin AndAlso a.XAxis = b.XAxis AndAlso a.YAxis = b.YAxis AndAlso a.ZAxis = b.ZAxis
+    End Operator
+    Public Shared Operator <>(a As Plane, b As Plane) As Boolean
+      Return Not a = b
+    End Operator
 
     ''' <summary>Least-squares plane through the points: the normal is the eigenvector of the smallest eigenvalue of their covariance.</summary>
     Public Shared Function FitPlaneToPoints(points As IEnumerable(Of Point3d), ByRef plane As Plane, ByRef maximumDeviation As Double) As PlaneFitResult

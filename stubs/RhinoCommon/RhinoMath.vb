@@ -5,6 +5,7 @@ Namespace Rhino
     Public Const ZeroTolerance As Double = 2.3283064365386963E-10
     Public Const SqrtEpsilon As Double = 1.490116119385E-08
     Public Const TwoPI As Double = 2.0 * Math.PI
+    Public Const HalfPI As Double = 0.5 * Math.PI
 
     Public Shared Function IsValidDouble(x As Double) As Boolean
       Return x <> UnsetValue AndAlso Not Double.IsNaN(x) AndAlso Not Double.IsInfinity(x)
