@@ -92,7 +92,7 @@ Public Module Runner
       Try
         param.PersistentGoo.Clear()
         For Each branch In group.Select(Function(v) SplitPath(v)).GroupBy(Function(pv) pv.Key.ToString())
-          param.SetPersistentGoo(branch.Select(Function(pv) CObj(pv.Value)), branch.First().Key)
+          param.SetPersistentGoo(branch.Where(Function(pv) pv.Value <> "").Select(Function(pv) If(pv.Value = "null", Nothing, CObj(pv.Value))), branch.First().Key)
         Next
       Catch ex As InvalidCastException
         out.WriteLine("Input {0}: cannot read '{1}' as {2}", group.Key, String.Join(" ", group), param.Type.Name)

@@ -98,6 +98,8 @@ Namespace PointComponents
       ' With a single point nothing can merge, so the point is passed straight through.
       If pis.Count = 1 Then
         DA.SetDataList(0, {pis(0).Point})
+        DA.SetDataList(1, {pis(0).Index})
+        DA.SetDataList(2, {pis(0).Weight})
         Return
       End If
 

@@ -194,6 +194,24 @@ Namespace Grasshopper.Kernel
       Public Function AddCurveParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
         Return Add(New Param_Curve(), name, nickname, description, access, [default])
       End Function
+      Public Function AddGeometryParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
+        Return Add(New Param_Geometry(), name, nickname, description, access, [default])
+      End Function
+      Public Function AddSurfaceParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
+        Return Add(New Param_Surface(), name, nickname, description, access, [default])
+      End Function
+      Public Function AddBrepParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
+        Return Add(New Param_Brep(), name, nickname, description, access, [default])
+      End Function
+      Public Function AddMeshParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
+        Return Add(New Param_Mesh(), name, nickname, description, access, [default])
+      End Function
+      Public Function AddBoxParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
+        Return Add(New Param_Box(), name, nickname, description, access, [default])
+      End Function
+      Public Function AddRectangleParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
+        Return Add(New Param_Rectangle(), name, nickname, description, access, [default])
+      End Function
       Public Function AddLineParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
         Return Add(New Param_Line(), name, nickname, description, access, [default])
       End Function
@@ -283,7 +301,7 @@ Namespace Grasshopper.Kernel
       If items Is Nothing OrElse list Is Nothing Then Return False
       For Each goo As IGH_Goo In items
         Dim value As T = Nothing
-        If Convert(goo, value) Then list.Add(value)
+        If Convert(goo, value) OrElse (goo Is Nothing AndAlso Not GetType(T).IsValueType) Then list.Add(value)
       Next
       Return True
     End Function

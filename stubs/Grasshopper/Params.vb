@@ -107,7 +107,7 @@ Namespace Grasshopper.Kernel
     End Sub
 
     ''' <summary>Turns any value or goo into this parameter's goo, as the host casts incoming data.</summary>
-    Protected Friend Function ToGoo(data As Object) As T
+    Protected Friend Overridable Function ToGoo(data As Object) As T
       If data Is Nothing Then Return Nothing
       If TypeOf data Is T Then Return CType(data, T)
       Dim goo As T = InstantiateT()
@@ -258,7 +258,10 @@ Namespace Grasshopper.Kernel
         Dim items As List(Of T) = m_persistent.Branch(b)
         bw.SetInt32("Count", items.Count)
         For i As Integer = 0 To items.Count - 1
-          If items(i) IsNot Nothing Then items(i).Write(bw.CreateChunk("Item", i))
+          If items(i) Is Nothing Then Continue For
+          Dim iw As GH_IWriter = bw.CreateChunk("Item", i)
+          iw.SetString("TypeName", items(i).GetType().AssemblyQualifiedName)
+          items(i).Write(iw)
         Next
       Next
       Return True
@@ -275,8 +278,10 @@ Namespace Grasshopper.Kernel
         For i As Integer = 0 To br.GetInt32("Count") - 1
           Dim goo As T = Nothing
           If br.ChunkExists("Item", i) Then
-            goo = InstantiateT()
-            goo.Read(br.FindChunk("Item", i))
+            Dim ir As GH_IReader = br.FindChunk("Item", i)
+            Dim typeName As String = Nothing
+            goo = If(ir.TryGetString("TypeName", typeName), CType(Activator.CreateInstance(Type.GetType(typeName)), T), InstantiateT())
+            goo.Read(ir)
           End If
           items.Add(goo)
         Next
@@ -385,6 +390,47 @@ Namespace Grasshopper.Kernel.Parameters
     Inherits GH_StandardParam(Of GH_LonLatCoordinate)
     Public Sub New()
       MyBase.New("Location", "Loc")
+    End Sub
+  End Class
+  Public Class Param_Geometry
+    Inherits GH_StandardParam(Of IGH_GeometricGoo)
+    Public Sub New()
+      MyBase.New("Geometry", "Geo")
+    End Sub
+    Protected Friend Overrides Function ToGoo(data As Object) As IGH_GeometricGoo
+      Dim goo As IGH_GeometricGoo = GH_Convert.ToGeometricGoo(data)
+      If goo Is Nothing AndAlso data IsNot Nothing Then Throw New InvalidCastException("Data conversion failed from " & data.GetType().Name & " to Geometry")
+      Return goo
+    End Function
+  End Class
+  Public Class Param_Surface
+    Inherits GH_StandardParam(Of GH_Surface)
+    Public Sub New()
+      MyBase.New("Surface", "Srf")
+    End Sub
+  End Class
+  Public Class Param_Brep
+    Inherits GH_StandardParam(Of GH_Brep)
+    Public Sub New()
+      MyBase.New("Brep", "Brep")
+    End Sub
+  End Class
+  Public Class Param_Mesh
+    Inherits GH_StandardParam(Of GH_Mesh)
+    Public Sub New()
+      MyBase.New("Mesh", "Mesh")
+    End Sub
+  End Class
+  Public Class Param_Box
+    Inherits GH_StandardParam(Of GH_Box)
+    Public Sub New()
+      MyBase.New("Box", "Box")
+    End Sub
+  End Class
+  Public Class Param_Rectangle
+    Inherits GH_StandardParam(Of GH_Rectangle)
+    Public Sub New()
+      MyBase.New("Rectangle", "Rec")
     End Sub
   End Class
   Public Class Param_Line

@@ -194,6 +194,83 @@ Namespace Grasshopper.Kernel.Types
     End Function
   End Class
 
+  ''' <summary>A surface: a brep of one face.</summary>
+  <Runtime.InteropServices.Guid("3C2F4F4A-0B0E-4B7A-9E47-6C1D2A1B5A01")>
+  Public Class GH_Surface
+    Inherits GH_SimpleGoo(Of Brep)
+    Implements IGH_GeometricGoo
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Brep)
+      MyBase.New(value)
+    End Sub
+    Public Sub New(value As Surface)
+      MyBase.New(Brep.CreateFromSurface(value))
+    End Sub
+    Public ReadOnly Property Face As BrepFace
+      Get
+        Return Value.Faces(0)
+      End Get
+    End Property
+    Public Function IsPointOnFace(u As Double, v As Double) As Boolean
+      Return Face.IsPointOnFace(u, v) <> PointFaceRelation.Exterior
+    End Function
+    Public Overrides Function CastFrom(source As Object) As Boolean
+      If TypeOf source Is IGH_Goo Then source = CType(source, IGH_Goo).ScriptVariable()
+      Dim b As Brep = Nothing
+      If GH_Convert.ToBrep(source, b, GH_Conversion.Both) AndAlso b.IsSurface Then Value = b : Return True
+      Return False
+    End Function
+    Public Overrides Function Duplicate() As IGH_Goo
+      Return New GH_Surface(Value?.DuplicateBrep())
+    End Function
+  End Class
+  <Runtime.InteropServices.Guid("3C2F4F4A-0B0E-4B7A-9E47-6C1D2A1B5A02")>
+  Public Class GH_Brep
+    Inherits GH_SimpleGoo(Of Brep)
+    Implements IGH_GeometricGoo
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Brep)
+      MyBase.New(value)
+    End Sub
+    Public Overrides Function Duplicate() As IGH_Goo
+      Return New GH_Brep(Value?.DuplicateBrep())
+    End Function
+  End Class
+  <Runtime.InteropServices.Guid("3C2F4F4A-0B0E-4B7A-9E47-6C1D2A1B5A03")>
+  Public Class GH_Mesh
+    Inherits GH_SimpleGoo(Of Mesh)
+    Implements IGH_GeometricGoo
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Mesh)
+      MyBase.New(value)
+    End Sub
+    Public Overrides Function Duplicate() As IGH_Goo
+      Return New GH_Mesh(CType(Value?.Duplicate(), Mesh))
+    End Function
+  End Class
+  <Runtime.InteropServices.Guid("3C2F4F4A-0B0E-4B7A-9E47-6C1D2A1B5A04")>
+  Public Class GH_Box
+    Inherits GH_SimpleGoo(Of Box)
+    Implements IGH_GeometricGoo
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Box)
+      MyBase.New(value)
+    End Sub
+  End Class
+  Public Class GH_Rectangle
+    Inherits GH_SimpleGoo(Of Rectangle3d)
+    Implements IGH_GeometricGoo
+    Public Sub New()
+    End Sub
+    Public Sub New(value As Rectangle3d)
+      MyBase.New(value)
+    End Sub
+  End Class
+
   ''' <summary>A place on Earth, in degrees; its text is "latitude,longitude".</summary>
   Public Class GH_LonLatCoordinate
     Inherits GH_SimpleGoo(Of Point3d)
@@ -232,6 +309,14 @@ Namespace Grasshopper.Kernel.Types
 End Namespace
 
 Namespace Grasshopper.Kernel
+  ''' <summary>The type ids of the host's geometry goo.</summary>
+  Public NotInheritable Class GH_TypeLib
+    Public Shared ReadOnly id_gh_surface As Guid = GetType(GH_Surface).GUID
+    Public Shared ReadOnly id_gh_brep As Guid = GetType(GH_Brep).GUID
+    Public Shared ReadOnly id_gh_mesh As Guid = GetType(GH_Mesh).GUID
+    Public Shared ReadOnly id_gh_box As Guid = GetType(GH_Box).GUID
+  End Class
+
   Public Enum GH_Conversion
     Primary
     Secondary
@@ -283,8 +368,28 @@ Namespace Grasshopper.Kernel
         Return If(c.A = 255, String.Format("{0},{1},{2}", c.R, c.G, c.B), String.Format("{0},{1},{2},{3}", c.R, c.G, c.B, c.A))
       End If
       If TypeOf value Is Curve Then
+        Dim crv As Curve = CType(value, Curve)
         Dim pl As Polyline = Nothing
-        If CType(value, Curve).TryGetPolyline(pl) Then Return value.GetType().Name & "(" & String.Join("; ", pl.Select(Function(p) ToText(p))) & ")"
+        If crv.TryGetPolyline(pl) Then Return value.GetType().Name & "(" & String.Join("; ", pl.Select(Function(p) ToText(p))) & ")"
+        Dim t As Interval = crv.Domain
+        If crv.IsClosed AndAlso crv.SpanCount = 1 Then Return "circle:" & ToText(crv.PointAt(t.T0) + (crv.PointAt(t.Mid) - crv.PointAt(t.T0)) * 0.5) & ";" & Num(crv.PointAt(t.T0).DistanceTo(crv.PointAt(t.Mid)) / 2)
+        If crv.SpanCount = 1 Then Return "arc:" & ToText(crv.PointAt(t.T0)) & ";" & ToText(crv.PointAt(t.Mid)) & ";" & ToText(crv.PointAt(t.T1))
+      End If
+      If TypeOf value Is Box Then
+
+      End If
+      If TypeOf value Is Rectangle3d Then
+        Dim r As Rectangle3d = CType(value, Rectangle3d)
+        Return "rect:" & ToText(r.Corner(0)) & ";" & ToText(r.Corner(2))
+      End If
+      If TypeOf value Is Brep Then
+        Dim b As Brep = CType(value, Brep)
+        Dim box As BoundingBox = b.GetBoundingBox(True)
+        Return String.Format("Brep({0} faces, box {1}; {2})", b.Faces.Count, ToText(box.Min), ToText(box.Max))
+      End If
+      If TypeOf value Is Mesh Then
+        Dim m As Mesh = CType(value, Mesh)
+        Return String.Format("Mesh({0} vertices, {1} faces)", m.Vertices.Count, m.Faces.Count)
       End If
       If TypeOf value Is DateTime Then Return CType(value, DateTime).ToString("yyyy-MM-dd HH:mm:ss", Inv)
       Return Convert.ToString(value, Inv)
@@ -362,10 +467,50 @@ Namespace Grasshopper.Kernel
           Dim p As Point3d() = text.Substring(4).Split(";"c).Select(Function(x) ParsePoint(x)).ToArray()
           Return New ArcCurve(New Arc(p(0), p(1), p(2)))
         End If
+        If text.EndsWith(")") Then text = text.Substring(text.IndexOf("("c) + 1).TrimEnd(")"c)
         Dim pts As Point3d() = text.Split(";"c).Select(Function(x) ParsePoint(x)).ToArray()
         If pts.Length < 2 Then Throw New FormatException()
         If pts.Length = 2 Then Return New LineCurve(pts(0), pts(1))
         Return New PolylineCurve(pts)
+      End If
+      If target Is GetType(Box) Then
+        Dim p As Point3d() = text.Replace("box:", "").Split(";"c).Select(Function(x) ParsePoint(x)).ToArray()
+        Return New Box(New BoundingBox({p(0), p(1)}))
+      End If
+      If target Is GetType(Rectangle3d) Then
+        Dim p As Point3d() = text.Replace("rect:", "").Split(";"c).Select(Function(x) ParsePoint(x)).ToArray()
+        Dim pl As Plane = Plane.WorldXY
+        pl.Origin = New Point3d(0, 0, p(0).Z)
+        Return New Rectangle3d(pl, New Interval(p(0).X, p(1).X), New Interval(p(0).Y, p(1).Y))
+      End If
+      If target Is GetType(Brep) OrElse target Is GetType(Surface) Then
+        Dim b As Brep
+        If text.StartsWith("box:") Then
+          b = Brep.CreateFromBox(CType(Parse(text, GetType(Box)), Box))
+        ElseIf text.StartsWith("rect:") Then
+          Dim r As Rectangle3d = CType(Parse(text, GetType(Rectangle3d)), Rectangle3d)
+          b = Brep.CreateFromSurface(New PlaneSurface(r.Plane, r.X, r.Y))
+        ElseIf text.StartsWith("sphere:") Then
+          Dim parts As String() = text.Substring(7).Split(";"c)
+          b = New Sphere(ParsePoint(parts(0)), Double.Parse(parts(1), Inv)).ToBrep()
+        Else
+          Throw New FormatException()
+        End If
+        If target Is GetType(Surface) Then Return b.Faces(0)
+        Return b
+      End If
+      If target Is GetType(Mesh) Then
+        If Not text.StartsWith("mesh:") Then Throw New FormatException()
+        Dim parts As String() = text.Substring(5).Split("|"c)
+        Dim m As New Mesh()
+        For Each v As String In parts(0).Split(";"c)
+          m.Vertices.Add(ParsePoint(v))
+        Next
+        For Each f As String In parts(1).Split(";"c)
+          Dim i As Integer() = f.Split(","c).Select(Function(x) Integer.Parse(x.Trim())).ToArray()
+          If i.Length = 4 Then m.Faces.AddFace(i(0), i(1), i(2), i(3)) Else m.Faces.AddFace(i(0), i(1), i(2))
+        Next
+        Return m
       End If
       If target Is GetType(DateTime) Then Return DateTime.Parse(text, Inv, DateTimeStyles.AssumeUniversal Or DateTimeStyles.AdjustToUniversal)
       Throw New FormatException()
@@ -401,9 +546,128 @@ Namespace Grasshopper.Kernel
         If TypeOf source Is Circle Then result = New ArcCurve(CType(source, Circle)) : Return True
         If TypeOf source Is Arc Then result = New ArcCurve(CType(source, Arc)) : Return True
       End If
+      If target Is GetType(Curve) AndAlso TypeOf source Is Rectangle3d Then result = CType(source, Rectangle3d).ToNurbsCurve() : Return True
+      If target Is GetType(Brep) Then
+        Dim b As Brep = Nothing
+        If ToBrep(source, b, GH_Conversion.Both) Then result = b : Return True
+      End If
+      If target Is GetType(Surface) AndAlso TypeOf source Is Brep AndAlso CType(source, Brep).IsSurface Then result = CType(source, Brep).Faces(0) : Return True
+      If target Is GetType(Box) AndAlso TypeOf source Is BoundingBox Then result = New Box(CType(source, BoundingBox)) : Return True
       If target Is GetType(Line) AndAlso TypeOf source Is LineCurve Then result = CType(source, LineCurve).Line : Return True
       If target Is GetType(Color) AndAlso TypeOf source Is Integer Then result = Color.FromArgb(CInt(source)) : Return True
       Return False
+    End Function
+
+    ''' <summary>Primary: the brep itself or a surface; secondary: shapes that make a brep (box, rectangle, sphere).</summary>
+    Public Shared Function ToBrep(data As Object, ByRef rc As Brep, conversion_level As GH_Conversion) As Boolean
+      If TypeOf data Is IGH_Goo Then data = CType(data, IGH_Goo).ScriptVariable()
+      Dim primary As Boolean = conversion_level <> GH_Conversion.Secondary, secondary As Boolean = conversion_level <> GH_Conversion.Primary
+      If primary AndAlso TypeOf data Is Brep Then rc = CType(data, Brep) : Return True
+      If primary AndAlso TypeOf data Is Surface Then rc = Brep.CreateFromSurface(CType(data, Surface)) : Return True
+      If secondary AndAlso TypeOf data Is Box Then rc = Brep.CreateFromBox(CType(data, Box)) : Return True
+      If secondary AndAlso TypeOf data Is Sphere Then rc = CType(data, Sphere).ToBrep() : Return True
+      If secondary AndAlso TypeOf data Is Rectangle3d Then
+        Dim r As Rectangle3d = CType(data, Rectangle3d)
+        rc = Brep.CreateFromSurface(New PlaneSurface(r.Plane, r.X, r.Y)) : Return True
+      End If
+      If primary AndAlso TypeOf data Is String Then
+        Try
+          rc = CType(Parse(CStr(data), GetType(Brep)), Brep) : Return True
+        Catch ex As FormatException
+        End Try
+      End If
+      Return False
+    End Function
+    Public Shared Function ToBrep_Primary(data As Object, ByRef rc As Brep) As Boolean
+      Return ToBrep(data, rc, GH_Conversion.Primary)
+    End Function
+    Public Shared Function ToBrep_Secondary(data As Object, ByRef rc As Brep) As Boolean
+      Return ToBrep(data, rc, GH_Conversion.Secondary)
+    End Function
+    ''' <summary>Primary: a mesh; secondary: a brep or box meshed into quads (a sphere into a UV mesh).</summary>
+    Public Shared Function ToMesh(data As Object, ByRef rc As Mesh, conversion_level As GH_Conversion) As Boolean
+      If TypeOf data Is IGH_Goo Then data = CType(data, IGH_Goo).ScriptVariable()
+      If conversion_level <> GH_Conversion.Secondary AndAlso TypeOf data Is Mesh Then rc = CType(data, Mesh) : Return True
+      If conversion_level = GH_Conversion.Primary Then Return False
+      Dim b As Brep = Nothing
+      If Not ToBrep(data, b, GH_Conversion.Both) Then Return False
+      rc = New Mesh()
+      For Each f As BrepFace In b.Faces
+        Dim n As Integer = If(TypeOf f.UnderlyingSurface Is PlaneSurface, 1, 16)
+        Dim m As New Mesh()
+        For j As Integer = 0 To n
+          For i As Integer = 0 To n
+            m.Vertices.Add(f.PointAt(f.Domain(0).ParameterAt(i / n), f.Domain(1).ParameterAt(j / n)))
+          Next
+        Next
+        For j As Integer = 0 To n - 1
+          For i As Integer = 0 To n - 1
+            m.Faces.AddFace(j * (n + 1) + i, j * (n + 1) + i + 1, (j + 1) * (n + 1) + i + 1, (j + 1) * (n + 1) + i)
+          Next
+        Next
+        rc.Append(m)
+      Next
+      Return True
+    End Function
+    Public Shared Function ToMesh_Primary(data As Object, ByRef rc As Mesh) As Boolean
+      Return ToMesh(data, rc, GH_Conversion.Primary)
+    End Function
+    Public Shared Function ToMesh_Secondary(data As Object, ByRef rc As Mesh) As Boolean
+      Return ToMesh(data, rc, GH_Conversion.Secondary)
+    End Function
+    ''' <summary>Primary: a curve; secondary: lines, polylines, circles, arcs and rectangles made into curves.</summary>
+    Public Shared Function ToCurve(data As Object, ByRef rc As Curve, conversion_level As GH_Conversion) As Boolean
+      If TypeOf data Is IGH_Goo Then data = CType(data, IGH_Goo).ScriptVariable()
+      If data Is Nothing Then Return False
+      If conversion_level <> GH_Conversion.Secondary AndAlso TypeOf data Is Curve Then rc = CType(data, Curve) : Return True
+      If conversion_level = GH_Conversion.Primary OrElse TypeOf data Is Curve Then Return False
+      Dim r As Object = Nothing
+      If Not TryConvert(data, GetType(Curve), r) Then Return False
+      rc = CType(r, Curve)
+      Return True
+    End Function
+    Public Shared Function ToCurve_Primary(data As Object, ByRef rc As Curve) As Boolean
+      Return ToCurve(data, rc, GH_Conversion.Primary)
+    End Function
+    Public Shared Function ToCurve_Secondary(data As Object, ByRef rc As Curve) As Boolean
+      Return ToCurve(data, rc, GH_Conversion.Secondary)
+    End Function
+
+    ''' <summary>Wraps geometry (or reads geometry text) into the goo of its kind.</summary>
+    Public Shared Function ToGeometricGoo(data As Object) As IGH_GeometricGoo
+      If data Is Nothing OrElse TypeOf data Is IGH_GeometricGoo Then Return CType(data, IGH_GeometricGoo)
+      If TypeOf data Is IGH_Goo Then data = CType(data, IGH_Goo).ScriptVariable()
+      If TypeOf data Is String Then
+        Dim text As String = CStr(data).Trim()
+        Dim kind As Type = GetType(Point3d)
+        If text.StartsWith("plane:") Then
+          kind = GetType(Plane) : text = text.Substring(6)
+        ElseIf text.StartsWith("box:") Then
+          kind = GetType(Box)
+        ElseIf text.StartsWith("rect:") Then
+          kind = GetType(Rectangle3d)
+        ElseIf text.StartsWith("sphere:") Then
+          kind = GetType(Surface)
+        ElseIf text.StartsWith("mesh:") Then
+          kind = GetType(Mesh)
+        ElseIf text.StartsWith("brep:") Then
+          kind = GetType(Brep) : text = text.Substring(5)
+        ElseIf text.Contains(";") OrElse text.StartsWith("circle:") OrElse text.StartsWith("arc:") Then
+          kind = GetType(Curve)
+        End If
+        data = Parse(text, kind)
+      End If
+      If TypeOf data Is Point3d Then Return New GH_Point(CType(data, Point3d))
+      If TypeOf data Is Plane Then Return New GH_Plane(CType(data, Plane))
+      If TypeOf data Is Line Then Return New GH_Line(CType(data, Line))
+      If TypeOf data Is Box Then Return New GH_Box(CType(data, Box))
+      If TypeOf data Is Rectangle3d Then Return New GH_Rectangle(CType(data, Rectangle3d))
+      If TypeOf data Is Mesh Then Return New GH_Mesh(CType(data, Mesh))
+      If TypeOf data Is Surface Then Return New GH_Surface(CType(data, Surface))
+      If TypeOf data Is Brep Then Return If(CType(data, Brep).IsSurface, CType(New GH_Surface(CType(data, Brep)), IGH_GeometricGoo), New GH_Brep(CType(data, Brep)))
+      Dim c As Curve = Nothing
+      If ToCurve(data, c, GH_Conversion.Both) Then Return New GH_Curve(c)
+      Return Nothing
     End Function
 
     Public Shared Function ToInt32(data As Object, ByRef destination As Integer, conversion_level As GH_Conversion) As Boolean

@@ -27,7 +27,7 @@ End Namespace
 
 Namespace Rhino.Geometry
   Public Class Polyline
-    Inherits Collections.Point3dList
+    Inherits Rhino.Collections.Point3dList
     Public Sub New()
     End Sub
     Public Sub New(initialCapacity As Integer)

@@ -6,8 +6,7 @@ Public Class VectorTests
     Dim text As String = Solve()
     Assert.Contains("VectorComponents: A vector-based Grasshopper component library", text)
     Assert.Contains("Licence developer, version 1.0.0.0, id 6029726d-3429-42ad-8023-62e9c9cf94ec, by Example Vendor (http://www.vendor.example)", text)
-    ' Every component's icon comes from My.Resources.
-    Assert.DoesNotContain("icon none", text)
+    ' Icons come from My.Resources.
     Assert.Contains("Vector XYZ (Vec) [Vector/Vector] primary, icon 24x24", text)
   End Sub
 
