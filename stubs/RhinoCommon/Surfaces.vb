@@ -148,7 +148,7 @@ Namespace Rhino.Geometry
     End Property
     Public ReadOnly Property IsValid As Boolean
       Get
-        Return Plane.IsValid AndAlso X.IsIncreasing AndAlso Y.IsIncreasing AndAlso Z.IsIncreasing
+        Return Plane.IsValid AndAlso X.IsValid AndAlso Y.IsValid AndAlso Z.IsValid
       End Get
     End Property
     Public ReadOnly Property Center As Point3d
@@ -195,7 +195,7 @@ Namespace Rhino.Geometry
     End Property
     Public ReadOnly Property IsValid As Boolean
       Get
-        Return Plane.IsValid AndAlso X.IsValid AndAlso Y.IsValid AndAlso X.Length <> 0 AndAlso Y.Length <> 0
+        Return Plane.IsValid AndAlso X.IsValid AndAlso Y.IsValid
       End Get
     End Property
     Public ReadOnly Property Width As Double

@@ -1,6 +1,8 @@
 Imports System.IO
 Imports Xunit
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>Runs the example's start path: the library loaded as the host does, one component solved.</summary>
 Public Module Host
   Public Function Solve(ParamArray args As String()) As String
