@@ -150,12 +150,12 @@ Public Module Runner
   Private Function FindType(types As List(Of Type), name As String) As Type
     Dim byClass As Type = types.FirstOrDefault(Function(t) String.Equals(t.Name, name, StringComparison.OrdinalIgnoreCase))
     If byClass IsNot Nothing Then Return byClass
-    Dim matches As List(Of Type) = types.Where(Function(t)
-                                                 Dim o As GH_DocumentObject = CType(Activator.CreateInstance(t), GH_DocumentObject)
-                                                 Return TypeOf o Is GH_Component AndAlso (String.Equals(o.Name, name, StringComparison.OrdinalIgnoreCase) OrElse o.NickName = name)
-                                               End Function).ToList()
-    ' A current component wins over its hidden (obsolete) namesake, which stays reachable by class name.
-    Return matches.OrderBy(Function(t) If(CType(Activator.CreateInstance(t), GH_DocumentObject).Exposure = GH_Exposure.hidden, 1, 0)).FirstOrDefault()
+    Dim objects As List(Of GH_DocumentObject) = types.Select(Function(t) CType(Activator.CreateInstance(t), GH_DocumentObject)).Where(Function(o) TypeOf o Is GH_Component).ToList()
+    ' A name wins over a nickname, and a current component over its hidden (obsolete) namesake, which stays
+    ' reachable by class name.
+    Dim match As GH_DocumentObject = objects.Where(Function(o) String.Equals(o.Name, name, StringComparison.OrdinalIgnoreCase) OrElse o.NickName = name).
+      OrderBy(Function(o) If(String.Equals(o.Name, name, StringComparison.OrdinalIgnoreCase), 0, 2) + If(o.Exposure = GH_Exposure.hidden, 1, 0)).FirstOrDefault()
+    Return match?.GetType()
   End Function
 
   Private Function FindParam(params As List(Of IGH_Param), key As String) As IGH_Param

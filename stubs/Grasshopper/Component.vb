@@ -45,6 +45,10 @@ Namespace Grasshopper.Kernel
       RegisterOutputParams(New GH_OutputParamManager(Me))
     End Sub
 
+    ''' <summary>The absolute tolerance of the active Rhino document.</summary>
+    Protected Shared Function DocumentTolerance() As Double
+      Return Rhino.RhinoDoc.ActiveDoc.ModelAbsoluteTolerance
+    End Function
     Public ReadOnly Property Params As GH_ComponentParamServer Implements IGH_Component.Params
     Public Property Message As String
     Public Property Hidden As Boolean

@@ -139,9 +139,10 @@ Namespace Rhino.Geometry
       End Get
     End Property
 
+    ''' <summary>The piece that holds t, taken from above at a joint.</summary>
     Private Function PieceAt(t As Double) As CurvePiece
       For Each p As CurvePiece In m_pieces
-        If t <= p.T1 Then Return p
+        If t < p.T1 Then Return p
       Next
       Return m_pieces(m_pieces.Count - 1)
     End Function
@@ -154,11 +155,14 @@ Namespace Rhino.Geometry
     Public Function CurvatureAt(t As Double) As Vector3d
       Return PieceAt(t).CurvatureAt(t)
     End Function
-    ''' <summary>The curvature frame: X along the tangent, Y towards the centre of curvature; False where the curve is straight.</summary>
+    ''' <summary>The curvature frame: X along the tangent, Y towards the centre of curvature (perpendicular
+    ''' to the tangent where the curve is straight); False outside the domain.</summary>
     Public Function FrameAt(t As Double, ByRef plane As Plane) As Boolean
-      Dim k As Vector3d = CurvatureAt(t)
-      If k.IsTiny(RhinoMath.ZeroTolerance) Then Return False
-      plane = New Plane(PointAt(t), TangentAt(t), k)
+      If t < Domain.Min - RhinoMath.SqrtEpsilon OrElse t > Domain.Max + RhinoMath.SqrtEpsilon Then Return False
+      Dim x As Vector3d = TangentAt(t)
+      Dim y As Vector3d = CurvatureAt(t)
+      If y.IsTiny(RhinoMath.ZeroTolerance) Then y.PerpendicularTo(x)
+      plane = New Plane(PointAt(t), x, y)
       Return True
     End Function
 
@@ -261,16 +265,18 @@ Namespace Rhino.Geometry
       Return False
     End Function
 
-    ''' <summary>Rotation-minimizing frames (Z along the tangent), carried from the first by small rotations.</summary>
+    ''' <summary>Rotation-minimizing frames (Z along the tangent), carried from the first by small rotations;
+    ''' Nothing unless the parameters increase strictly and lie on the curve.</summary>
     Public Function GetPerpendicularFrames(parameters As IEnumerable(Of Double)) As Plane()
       Dim ts As Double() = parameters.ToArray()
-      If ts.Length = 0 Then Return Nothing
+      If ts.Length = 0 OrElse ts(0) < Domain.Min - RhinoMath.SqrtEpsilon OrElse ts(ts.Length - 1) > Domain.Max + RhinoMath.SqrtEpsilon Then Return Nothing
+      For i As Integer = 1 To ts.Length - 1
+        If ts(i) <= ts(i - 1) Then Return Nothing
+      Next
       Dim frames(ts.Length - 1) As Plane
       Dim z As Vector3d = TangentAt(ts(0))
-      Dim x As Vector3d
-      Dim k As Vector3d = CurvatureAt(ts(0))
-      If k.IsTiny(RhinoMath.ZeroTolerance) Then x.PerpendicularTo(z) Else x = k
-      frames(0) = New Plane(PointAt(ts(0)), x, Vector3d.CrossProduct(z, x))
+      frames(0) = New Plane(PointAt(ts(0)), z)
+      Dim x As Vector3d = frames(0).XAxis
       For i As Integer = 1 To ts.Length - 1
         Const steps As Integer = 32
         For s As Integer = 1 To steps
@@ -284,27 +290,61 @@ Namespace Rhino.Geometry
       Return frames
     End Function
 
-    ''' <summary>Distances between two curves, sampled on A and measured to B's closest points:
-    ''' maxDistance is the largest such distance, at maxDistanceParameterA/B; likewise the smallest.</summary>
+    ''' <summary>Distances between two curves where they overlap: points of each curve are measured to the
+    ''' other, leaving out those whose closest point falls on the other's end (past the overlap) or faces
+    ''' another part of the first curve (its own closest point on the first curve lies farther away).
+    ''' maxDistance is the largest such distance, minDistance the smallest, with their parameters on A and B.</summary>
     Public Shared Function GetDistancesBetweenCurves(curveA As Curve, curveB As Curve, tolerance As Double,
         ByRef maxDistance As Double, ByRef maxDistanceParameterA As Double, ByRef maxDistanceParameterB As Double,
         ByRef minDistance As Double, ByRef minDistanceParameterA As Double, ByRef minDistanceParameterB As Double,
         Optional ByRef reserved As Double = 0) As Boolean
       If curveA Is Nothing OrElse curveB Is Nothing Then Return False
       maxDistance = -1 : minDistance = Double.MaxValue
-      Const samples As Integer = 256
-      For Each piece As CurvePiece In curveA.m_pieces
-        For s As Integer = 0 To samples
-          Dim ta As Double = piece.T0 + (piece.T1 - piece.T0) * s / samples
-          Dim pa As Point3d = piece.PointAt(ta)
-          Dim tb As Double
-          curveB.ClosestPoint(pa, tb)
-          Dim d As Double = pa.DistanceTo(curveB.PointAt(tb))
-          If d > maxDistance Then maxDistance = d : maxDistanceParameterA = ta : maxDistanceParameterB = tb
-          If d < minDistance Then minDistance = d : minDistanceParameterA = ta : minDistanceParameterB = tb
+      For Each pair As Curve() In {New Curve() {curveA, curveB}, New Curve() {curveB, curveA}}
+        Dim source As Curve = pair(0), target As Curve = pair(1)
+        Dim swap As Boolean = source Is curveB
+        ' The distance from source(t) to target, or -1 where the two do not overlap there.
+        Dim distance As Func(Of Double, Double) =
+          Function(t)
+            Dim tt, ts As Double
+            Dim p As Point3d = source.PointAt(t)
+            target.ClosestPoint(p, tt)
+            If Not target.IsClosed AndAlso (Math.Abs(tt - target.Domain.T0) <= 1.0E-12 OrElse Math.Abs(tt - target.Domain.T1) <= 1.0E-12) Then Return -1
+            Dim d As Double = p.DistanceTo(target.PointAt(tt))
+            source.ClosestPoint(target.PointAt(tt), ts)
+            If source.PointAt(ts).DistanceTo(p) > d + tolerance Then Return -1
+            Return d
+          End Function
+        Const samples As Integer = 256
+        For Each piece As CurvePiece In source.m_pieces
+          Dim h As Double = (piece.T1 - piece.T0) / samples
+          For k As Integer = 0 To samples
+            Dim t As Double = piece.T0 + h * k
+            Dim d As Double = distance(t)
+            If d < 0 Then Continue For
+            If d > maxDistance Then
+              ' Golden-section search around the sample for the true maximum.
+              Dim a As Double = Math.Max(piece.T0, t - h), b As Double = Math.Min(piece.T1, t + h)
+              For n As Integer = 1 To 60
+                Dim m1 As Double = b - (b - a) * 0.618034, m2 As Double = a + (b - a) * 0.618034
+                If distance(m1) < distance(m2) Then a = m1 Else b = m2
+              Next
+              If distance((a + b) / 2) > d Then t = (a + b) / 2 : d = distance(t)
+              maxDistance = d
+              Dim tt As Double
+              target.ClosestPoint(source.PointAt(t), tt)
+              maxDistanceParameterA = If(swap, tt, t) : maxDistanceParameterB = If(swap, t, tt)
+            End If
+            If d < minDistance Then
+              minDistance = d
+              Dim tt As Double
+              target.ClosestPoint(source.PointAt(t), tt)
+              minDistanceParameterA = If(swap, tt, t) : minDistanceParameterB = If(swap, t, tt)
+            End If
+          Next
         Next
       Next
-      Return True
+      Return maxDistance >= 0
     End Function
 
     Public Overrides Function GetBoundingBox(accurate As Boolean) As BoundingBox

@@ -82,6 +82,14 @@ Namespace Rhino.Geometry
     Public Sub New(t0 As Double, t1 As Double)
       Me.T0 = t0 : Me.T1 = t1
     End Sub
+    Default Public Property Item(index As Integer) As Double
+      Get
+        Return If(index = 0, T0, T1)
+      End Get
+      Set(value As Double)
+        If index = 0 Then T0 = value Else T1 = value
+      End Set
+    End Property
     Public Shared ReadOnly Property Unset As Interval
       Get
         Return New Interval(RhinoMath.UnsetValue, RhinoMath.UnsetValue)
