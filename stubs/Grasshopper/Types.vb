@@ -380,7 +380,7 @@ Namespace Grasshopper.Kernel
       End If
       If TypeOf value Is Rectangle3d Then
         Dim r As Rectangle3d = CType(value, Rectangle3d)
-        Return "rect:" & ToText(r.Corner(0)) & ";" & ToText(r.Corner(2))
+        Return "Rectangle(" & String.Join("; ", {0, 1, 2, 3}.Select(Function(i) ToText(r.Corner(i)))) & ")"
       End If
       If TypeOf value Is Brep Then
         Dim b As Brep = CType(value, Brep)
@@ -476,6 +476,10 @@ Namespace Grasshopper.Kernel
       If target Is GetType(Box) Then
         Dim p As Point3d() = text.Replace("box:", "").Split(";"c).Select(Function(x) ParsePoint(x)).ToArray()
         Return New Box(New BoundingBox({p(0), p(1)}))
+      End If
+      If target Is GetType(Rectangle3d) AndAlso text.StartsWith("Rectangle(") Then
+        Dim c As Point3d() = text.Substring(10).TrimEnd(")"c).Split(";"c).Select(Function(x) ParsePoint(x)).ToArray()
+        Return New Rectangle3d(New Plane(c(0), c(1) - c(0), c(3) - c(0)), c(0).DistanceTo(c(1)), c(0).DistanceTo(c(3)))
       End If
       If target Is GetType(Rectangle3d) Then
         Dim p As Point3d() = text.Replace("rect:", "").Split(";"c).Select(Function(x) ParsePoint(x)).ToArray()
@@ -644,7 +648,7 @@ Namespace Grasshopper.Kernel
           kind = GetType(Plane) : text = text.Substring(6)
         ElseIf text.StartsWith("box:") Then
           kind = GetType(Box)
-        ElseIf text.StartsWith("rect:") Then
+        ElseIf text.StartsWith("rect:") OrElse text.StartsWith("Rectangle(") Then
           kind = GetType(Rectangle3d)
         ElseIf text.StartsWith("sphere:") Then
           kind = GetType(Surface)
