@@ -19,7 +19,7 @@ Public Module Program
 End Module
 
 Public Module Runner
-  Private Const Usage As String = "Usage: Example [""<component name, nickname or class>"" [Input=value ...] [--init CODE] [--menu ""Item""] [--save FILE] [--open FILE] [--upgrade]]"
+  Private Const Usage As String = "Usage: Example [""<component name, nickname or class>"" [Input=value ...] [--init CODE] [--menu ""Item""] [--save FILE] [--open FILE] [--upgrade] [--preview] [--bake]]"
 
   ''' <summary>The library as the host finds it: its info and every object type it can place.</summary>
   Public Function LoadLibrary(ByRef info As GH_AssemblyInfo) As List(Of Type)
@@ -64,7 +64,7 @@ Public Module Runner
     Dim inputs As New List(Of KeyValuePair(Of String, String))
     Dim menus As New List(Of String)
     Dim saveFile As String = Nothing
-    Dim upgrade As Boolean = False
+    Dim upgrade As Boolean = False, preview As Boolean = False, bake As Boolean = False
     Dim i As Integer = 1
     While i < args.Length
       Dim a As String = args(i)
@@ -73,6 +73,8 @@ Public Module Runner
         Case "--menu" : i += 1 : menus.Add(args(i))
         Case "--save" : i += 1 : saveFile = args(i)
         Case "--upgrade" : upgrade = True
+        Case "--preview" : preview = True
+        Case "--bake" : bake = True
         Case "--open"
           i += 1
           Dim archive As New GH_Archive()
@@ -119,8 +121,28 @@ Public Module Runner
       component = replacement
     End If
 
+    Dim redraws As Integer = Rhino.RhinoDoc.ActiveDoc.Views.RedrawCount
     doc.NewSolution(False)
     PrintResults(component, out)
+    If preview Then
+      out.WriteLine("Clipping box: " & If(component.ClippingBox.IsValid, GH_Convert.ToText(component.ClippingBox.Min) & " to " & GH_Convert.ToText(component.ClippingBox.Max), "empty"))
+      PrintPreview(component, out, "Shaded preview", True)
+      PrintPreview(component, out, "Wireframe preview", False)
+      ' A preview built in the background asks for a redraw when it is done; wait a moment for one.
+      Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+      While Rhino.RhinoDoc.ActiveDoc.Views.RedrawCount = redraws AndAlso watch.ElapsedMilliseconds < 1000
+        Threading.Thread.Sleep(10)
+      End While
+      If Rhino.RhinoDoc.ActiveDoc.Views.RedrawCount <> redraws Then PrintPreview(component, out, "Shaded preview after redraw", True)
+    End If
+    If bake Then
+      Dim ids As New List(Of Guid)
+      component.BakeGeometry(Rhino.RhinoDoc.ActiveDoc, New Rhino.DocObjects.ObjectAttributes(), ids)
+      out.WriteLine("Baked {0} object(s):", ids.Count)
+      For Each id As Guid In ids
+        out.WriteLine("  " & GH_Convert.ToText(Rhino.RhinoDoc.ActiveDoc.Objects.FindGeometry(id)))
+      Next
+    End If
 
     If saveFile IsNot Nothing Then
       Dim archive As New GH_Archive()
@@ -174,7 +196,8 @@ Public Module Runner
   End Function
 
   ''' <summary>Opens the context menu as a right-click does and clicks the named item ("Parent/Item");
-  ''' "Input:Item" opens the menu of that input instead of the component's.</summary>
+  ''' "Input:Item" opens the menu of that input instead of the component's; "Parent/Prefix=value" sets a
+  ''' digit scroller.</summary>
   Private Function ClickMenu(component As GH_Component, spec As String) As String
     Dim menu As New ToolStripDropDown()
     Dim colon As Integer = spec.IndexOf(":"c)
@@ -188,6 +211,14 @@ Public Module Runner
     Dim items As ToolStripItemCollection = menu.Items
     Dim parts As String() = spec.Split("/"c)
     For k As Integer = 0 To parts.Length - 1
+      Dim eq As Integer = parts(k).IndexOf("="c)
+      If k = parts.Length - 1 AndAlso eq > 0 Then
+        Dim scroller As Grasshopper.GUI.GH_DigitScroller = items.OfType(Of ToolStripControlHost)().Select(Function(h) TryCast(h.Control, Grasshopper.GUI.GH_DigitScroller)).
+          FirstOrDefault(Function(c) c IsNot Nothing AndAlso c.Prefix = parts(k).Substring(0, eq))
+        If scroller Is Nothing Then Return String.Format("No control '{0}'", parts(k).Substring(0, eq))
+        scroller.Value = Decimal.Parse(parts(k).Substring(eq + 1), Globalization.CultureInfo.InvariantCulture)
+        Exit For
+      End If
       Dim item As ToolStripMenuItem = items.OfType(Of ToolStripMenuItem)().FirstOrDefault(Function(x) x.Text = parts(k))
       If item Is Nothing Then Return String.Format("No menu item '{0}' (items: {1})", parts(k), String.Join(", ", items.OfType(Of ToolStripItem)().Select(Function(x) x.Text).Where(Function(x) x <> "")))
       If k = parts.Length - 1 Then
@@ -199,6 +230,18 @@ Public Module Runner
     Next
     Return Nothing
   End Function
+
+  ''' <summary>Draws the component as a viewport does, meshes then wires, and prints the draw calls.</summary>
+  Private Sub PrintPreview(component As GH_Component, out As TextWriter, title As String, shaded As Boolean)
+    Dim display As New Rhino.Display.DisplayPipeline(shaded)
+    Dim args As New GH_PreviewArgs(display, New Rhino.Display.RhinoViewport())
+    component.DrawViewportMeshes(args)
+    component.DrawViewportWires(args)
+    out.WriteLine(title & ":")
+    For Each c As String In display.Calls
+      out.WriteLine("  " & c)
+    Next
+  End Sub
 
   Private Sub PrintResults(component As GH_Component, out As TextWriter)
     out.WriteLine("{0} ({1})", component.Name, component.NickName)

@@ -146,7 +146,7 @@ Namespace VectorComponents
       AddHandler scroller_relative.ValueChanged, AddressOf Menu_RelativeSizeChanged
       GH_DocumentObject.Menu_AppendCustomItem(itm_arrows.DropDown, scroller_relative, Nothing, True, 150, False)
 
-      GH_DocumentObject.Menu_AppendItem(menu, "Apply Gradient", AddressOf Menu_ApplyGradientClicked, m_applyGradient)
+      GH_DocumentObject.Menu_AppendItem(menu, "Apply Gradient", AddressOf Menu_ApplyGradientClicked, True, m_applyGradient)
       GH_DocumentObject.Menu_AppendItem(menu, "Gradient…", AddressOf Menu_GradientClicked)
     End Sub
 

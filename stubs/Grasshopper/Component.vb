@@ -62,6 +62,21 @@ Namespace Grasshopper.Kernel
     End Sub
     Protected Overridable Sub AppendAdditionalComponentMenuItems(menu As ToolStripDropDown)
     End Sub
+
+    ''' <summary>The region the preview needs; this component draws nothing of its own.</summary>
+    Public Overridable ReadOnly Property ClippingBox As Rhino.Geometry.BoundingBox
+      Get
+        Return Rhino.Geometry.BoundingBox.Empty
+      End Get
+    End Property
+    Public Overridable Sub DrawViewportWires(args As IGH_PreviewArgs)
+    End Sub
+    Public Overridable Sub DrawViewportMeshes(args As IGH_PreviewArgs)
+    End Sub
+    Public Overridable Sub BakeGeometry(doc As Rhino.RhinoDoc, att As Rhino.DocObjects.ObjectAttributes, obj_ids As List(Of Guid))
+    End Sub
+    Public Overridable Sub AppendRenderGeometry(args As GH_RenderArgs)
+    End Sub
     Public Overrides Function AppendMenuItems(menu As ToolStripDropDown) As Boolean
       AppendAdditionalComponentMenuItems(menu)
       Return True

@@ -230,6 +230,12 @@ Namespace Grasshopper.Kernel
       menu.Items.Add(item)
       Return item
     End Function
+    ''' <summary>Puts a control (such as a digit scroller) into the menu.</summary>
+    Public Shared Function Menu_AppendCustomItem(menu As ToolStripDropDown, control As Control, keydown As GUI.GH_MenuCustomControl.KeyDownEventHandler, enabled As Boolean, width As Integer, lockOnFocus As Boolean) As Boolean
+      control.Width = width
+      menu.Items.Add(New ToolStripControlHost(control) With {.Enabled = enabled})
+      Return True
+    End Function
     Public Shared Function Menu_AppendSeparator(menu As ToolStrip) As ToolStripSeparator
       Dim sep As New ToolStripSeparator()
       menu.Items.Add(sep)
