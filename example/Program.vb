@@ -211,18 +211,19 @@ Public Module Runner
     Dim items As ToolStripItemCollection = menu.Items
     Dim parts As String() = spec.Split("/"c)
     For k As Integer = 0 To parts.Length - 1
-      Dim eq As Integer = parts(k).IndexOf("="c)
+      Dim part As String = parts(k)
+      Dim eq As Integer = part.IndexOf("="c)
       If k = parts.Length - 1 AndAlso eq > 0 Then
         Dim scroller As Grasshopper.GUI.GH_DigitScroller = items.OfType(Of ToolStripControlHost)().Select(Function(h) TryCast(h.Control, Grasshopper.GUI.GH_DigitScroller)).
-          FirstOrDefault(Function(c) c IsNot Nothing AndAlso c.Prefix = parts(k).Substring(0, eq))
-        If scroller Is Nothing Then Return String.Format("No control '{0}'", parts(k).Substring(0, eq))
-        scroller.Value = Decimal.Parse(parts(k).Substring(eq + 1), Globalization.CultureInfo.InvariantCulture)
+          FirstOrDefault(Function(c) c IsNot Nothing AndAlso c.Prefix = part.Substring(0, eq))
+        If scroller Is Nothing Then Return String.Format("No control '{0}'", part.Substring(0, eq))
+        scroller.Value = Decimal.Parse(part.Substring(eq + 1), Globalization.CultureInfo.InvariantCulture)
         Exit For
       End If
-      Dim item As ToolStripMenuItem = items.OfType(Of ToolStripMenuItem)().FirstOrDefault(Function(x) x.Text = parts(k))
-      If item Is Nothing Then Return String.Format("No menu item '{0}' (items: {1})", parts(k), String.Join(", ", items.OfType(Of ToolStripItem)().Select(Function(x) x.Text).Where(Function(x) x <> "")))
+      Dim item As ToolStripMenuItem = items.OfType(Of ToolStripMenuItem)().FirstOrDefault(Function(x) x.Text = part)
+      If item Is Nothing Then Return String.Format("No menu item '{0}' (items: {1})", part, String.Join(", ", items.OfType(Of ToolStripItem)().Select(Function(x) x.Text).Where(Function(x) x <> "")))
       If k = parts.Length - 1 Then
-        If Not item.Enabled Then Return String.Format("Menu item '{0}' is disabled", parts(k))
+        If Not item.Enabled Then Return String.Format("Menu item '{0}' is disabled", part)
         item.PerformClick()
       Else
         items = item.DropDownItems

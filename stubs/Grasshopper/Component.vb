@@ -17,7 +17,6 @@ Namespace Grasshopper.Kernel
     ReadOnly Property Iteration As Integer
     Function GetData(Of T)(index As Integer, ByRef destination As T) As Boolean
     Function GetDataList(Of T)(index As Integer, list As List(Of T)) As Boolean
-    Function GetDataTree(Of T As {Class, IGH_Goo})(index As Integer, ByRef tree As GH_Structure(Of T)) As Boolean
     Function SetData(paramIndex As Integer, data As Object) As Boolean
     Function SetDataList(paramIndex As Integer, data As IEnumerable) As Boolean
     Function SetDataTree(paramIndex As Integer, tree As IGH_Structure) As Boolean
@@ -167,9 +166,6 @@ Namespace Grasshopper.Kernel
         List.Add(param)
         Return List.Count - 1
       End Function
-      Public Function AddParameter(param As IGH_Param) As Integer
-        Return AddParameter(param, param.Name, param.NickName, CType(param, GH_DocumentObject).Description, param.Access)
-      End Function
       Private Function Add(param As IGH_Param, name As String, nickname As String, description As String, access As GH_ParamAccess, defaultValue As Object) As Integer
         Dim index As Integer = AddParameter(param, name, nickname, description, access)
         If defaultValue IsNot Nothing Then param.SetPersistentGoo({defaultValue}, Nothing)
@@ -191,9 +187,6 @@ Namespace Grasshopper.Kernel
       End Function
       Public Function AddBooleanParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
         Return Add(New Param_Boolean(), name, nickname, description, access, [default])
-      End Function
-      Public Function AddTextParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
-        Return Add(New Param_String(), name, nickname, description, access, [default])
       End Function
       Public Function AddColourParameter(name As String, nickname As String, description As String, access As GH_ParamAccess, Optional [default] As Object = Nothing) As Integer
         Return Add(New Param_Colour(), name, nickname, description, access, [default])
@@ -321,18 +314,6 @@ Namespace Grasshopper.Kernel
       For Each goo As IGH_Goo In items
         Dim value As T = Nothing
         If Convert(goo, value) OrElse (goo Is Nothing AndAlso Not GetType(T).IsValueType) Then list.Add(value)
-      Next
-      Return True
-    End Function
-    Public Function GetDataTree(Of T As {Class, IGH_Goo})(index As Integer, ByRef tree As GH_Structure(Of T)) As Boolean Implements IGH_DataAccess.GetDataTree
-      Dim source As IGH_Structure = Inputs(index).VolatileData
-      tree = New GH_Structure(Of T)
-      For Each p As GH_Path In source.Paths
-        Dim items As List(Of T) = tree.EnsurePath(p)
-        For Each goo As IGH_Goo In source.get_Branch(p)
-          Dim value As T = Nothing
-          If goo Is Nothing OrElse Convert(goo, value) Then items.Add(value)
-        Next
       Next
       Return True
     End Function

@@ -98,11 +98,6 @@ Namespace Grasshopper.Kernel.Data
         Return DataCount = 0
       End Get
     End Property
-    Public ReadOnly Property Branches As List(Of List(Of T))
-      Get
-        Return m_paths.Select(Function(p) m_branches(p)).ToList()
-      End Get
-    End Property
     Public ReadOnly Property Branch(path As GH_Path) As List(Of T)
       Get
         Dim b As List(Of T) = Nothing
@@ -121,11 +116,6 @@ Namespace Grasshopper.Kernel.Data
     Private Function get_BranchList(index As Integer) As IList Implements IGH_Structure.get_Branch
       Return Branch(index)
     End Function
-    Public ReadOnly Property PathExists(path As GH_Path) As Boolean
-      Get
-        Return m_branches.ContainsKey(path)
-      End Get
-    End Property
     Public ReadOnly Property FirstItem(filter_nulls As Boolean) As T
       Get
         For Each x As T In AllData(filter_nulls)
@@ -137,11 +127,6 @@ Namespace Grasshopper.Kernel.Data
     Public ReadOnly Property DataItem(index As Integer) As T
       Get
         Return AllData(False).ElementAt(index)
-      End Get
-    End Property
-    Public ReadOnly Property DataItem(path As GH_Path, index As Integer) As T
-      Get
-        Return m_branches(path)(index)
       End Get
     End Property
 
@@ -188,9 +173,6 @@ Namespace Grasshopper.Kernel.Data
     End Function
     Private Function AllGoo(skipNulls As Boolean) As IEnumerable(Of IGH_Goo) Implements IGH_Structure.AllData
       Return AllData(skipNulls).Cast(Of IGH_Goo)()
-    End Function
-    Public Function FlattenData() As List(Of T)
-      Return AllData(False).ToList()
     End Function
     Public Overrides Function ToString() As String
       Return String.Format("Tree ({0} branches, {1} items)", PathCount, DataCount)

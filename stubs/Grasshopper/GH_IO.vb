@@ -9,7 +9,6 @@ Namespace GH_IO.Serialization
     Sub SetDouble(item_name As String, item_value As Double)
     Sub SetBoolean(item_name As String, item_value As Boolean)
     Sub SetString(item_name As String, item_value As String)
-    Sub SetGuid(item_name As String, item_value As Guid)
     Function CreateChunk(chunk_name As String) As GH_IWriter
     Function CreateChunk(chunk_name As String, chunk_index As Integer) As GH_IWriter
   End Interface
@@ -20,7 +19,6 @@ Namespace GH_IO.Serialization
     Function GetDouble(item_name As String) As Double
     Function GetBoolean(item_name As String) As Boolean
     Function GetString(item_name As String) As String
-    Function GetGuid(item_name As String) As Guid
     Function TryGetInt32(item_name As String, ByRef item_value As Integer) As Boolean
     Function TryGetDouble(item_name As String, ByRef item_value As Double) As Boolean
     Function TryGetBoolean(item_name As String, ByRef item_value As Boolean) As Boolean
@@ -62,9 +60,6 @@ Namespace GH_IO.Serialization
     Public Sub SetString(item_name As String, item_value As String) Implements GH_IWriter.SetString
       SetItem(item_name, item_value)
     End Sub
-    Public Sub SetGuid(item_name As String, item_value As Guid) Implements GH_IWriter.SetGuid
-      SetItem(item_name, item_value.ToString())
-    End Sub
     Public Function CreateChunk(chunk_name As String) As GH_IWriter Implements GH_IWriter.CreateChunk
       Return CreateChunk(chunk_name, -1)
     End Function
@@ -92,9 +87,6 @@ Namespace GH_IO.Serialization
     End Function
     Public Function GetString(item_name As String) As String Implements GH_IReader.GetString
       Return GetItem(item_name)
-    End Function
-    Public Function GetGuid(item_name As String) As Guid Implements GH_IReader.GetGuid
-      Return Guid.Parse(GetItem(item_name))
     End Function
     Public Function TryGetInt32(item_name As String, ByRef item_value As Integer) As Boolean Implements GH_IReader.TryGetInt32
       If Not ItemExists(item_name) Then Return False

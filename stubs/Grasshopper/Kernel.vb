@@ -11,10 +11,6 @@ Namespace Grasshopper.Kernel
     primary = 2
     secondary = 4
     tertiary = 8
-    quarternary = 16
-    quinary = 32
-    senary = 64
-    septenary = 128
     obscure = 65536
   End Enum
   Public Enum GH_ParamAccess
@@ -57,12 +53,6 @@ Namespace Grasshopper.Kernel
     Protected Overridable ReadOnly Property Icon As Bitmap
       Get
         Return Nothing
-      End Get
-    End Property
-    ''' <summary>The library's icon as the host reads it.</summary>
-    Public ReadOnly Property AssemblyIcon As Bitmap
-      Get
-        Return Icon
       End Get
     End Property
     Public Overridable ReadOnly Property Description As String
@@ -283,11 +273,6 @@ Namespace Grasshopper.Kernel
         Return m_objects.AsReadOnly()
       End Get
     End Property
-    Public ReadOnly Property ObjectCount As Integer
-      Get
-        Return m_objects.Count
-      End Get
-    End Property
     Public Function AddObject(obj As IGH_DocumentObject, update As Boolean) As Boolean
       If m_objects.Contains(obj) Then Return False
       m_objects.Add(obj)
@@ -300,9 +285,6 @@ Namespace Grasshopper.Kernel
       CType(obj, GH_DocumentObject).Document = Nothing
       If update Then NewSolution(False)
       Return True
-    End Function
-    Public Function FindObject(id As Guid, topLevelOnly As Boolean) As IGH_DocumentObject
-      Return m_objects.FirstOrDefault(Function(o) o.InstanceGuid = id)
     End Function
     Public Sub NewSolution(expireAllObjects As Boolean)
       Dim solved As New HashSet(Of GH_Component)

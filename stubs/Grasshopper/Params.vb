@@ -344,12 +344,6 @@ Namespace Grasshopper.Kernel.Parameters
       MyBase.New("Boolean", "Bool")
     End Sub
   End Class
-  Public Class Param_String
-    Inherits GH_StandardParam(Of GH_String)
-    Public Sub New()
-      MyBase.New("Text", "Txt")
-    End Sub
-  End Class
   Public Class Param_Colour
     Inherits GH_StandardParam(Of GH_Colour)
     Public Sub New()

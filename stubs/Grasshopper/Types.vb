@@ -121,14 +121,6 @@ Namespace Grasshopper.Kernel.Types
       MyBase.New(value)
     End Sub
   End Class
-  Public Class GH_String
-    Inherits GH_SimpleGoo(Of String)
-    Public Sub New()
-    End Sub
-    Public Sub New(value As String)
-      MyBase.New(value)
-    End Sub
-  End Class
   Public Class GH_Colour
     Inherits GH_SimpleGoo(Of Color)
     Public Sub New()
@@ -423,7 +415,6 @@ Namespace Grasshopper.Kernel
         End Select
         Throw New FormatException()
       End If
-      If target Is GetType(String) Then Return text
       If target Is GetType(Point3d) Then Return ParsePoint(text)
       If target Is GetType(Vector3d) Then Return New Vector3d(ParsePoint(text))
       If target Is GetType(Plane) Then

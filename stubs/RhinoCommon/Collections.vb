@@ -46,25 +46,6 @@ Namespace Rhino.Geometry
         Return Me(Count - 1)
       End Get
     End Property
-    Public ReadOnly Property IsClosed As Boolean
-      Get
-        Return Count > 2 AndAlso First.DistanceTo(Last) <= RhinoMath.ZeroTolerance
-      End Get
-    End Property
-    Public ReadOnly Property IsValid As Boolean
-      Get
-        Return Count >= 2 AndAlso Me.All(Function(p) p.IsValid)
-      End Get
-    End Property
-    Public ReadOnly Property Length As Double
-      Get
-        Dim l As Double = 0
-        For i As Integer = 1 To Count - 1
-          l += Me(i - 1).DistanceTo(Me(i))
-        Next
-        Return l
-      End Get
-    End Property
     Public Shadows Function Transform(xform As Transform) As Boolean
       MyBase.Transform(xform)
       Return True
@@ -81,9 +62,6 @@ Namespace Rhino.Geometry
         End If
       End While
       Return removed
-    End Function
-    Public Function ToPolylineCurve() As PolylineCurve
-      Return New PolylineCurve(Me)
     End Function
   End Class
 End Namespace

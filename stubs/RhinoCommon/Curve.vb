@@ -194,11 +194,6 @@ Namespace Rhino.Geometry
       Next
       Return Domain.T1
     End Function
-    Public Function LengthParameter(segmentLength As Double, ByRef t As Double) As Boolean
-      If segmentLength < 0 OrElse segmentLength > GetLength() Then Return False
-      t = ParameterAtLength(segmentLength)
-      Return True
-    End Function
 
     Public Function ClosestPoint(testPoint As Point3d, ByRef t As Double) As Boolean
       Dim best As Double = Double.MaxValue

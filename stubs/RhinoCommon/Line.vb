@@ -29,12 +29,6 @@ Namespace Rhino.Geometry
         Return [To] - From
       End Get
     End Property
-    Public ReadOnly Property UnitTangent As Vector3d
-      Get
-        Dim d As Vector3d = Direction : d.Unitize()
-        Return d
-      End Get
-    End Property
     Public ReadOnly Property Length As Double
       Get
         Return From.DistanceTo([To])
@@ -62,10 +56,6 @@ Namespace Rhino.Geometry
     Public Function DistanceTo(testPoint As Point3d, limitToFiniteSegment As Boolean) As Double
       Return ClosestPoint(testPoint, limitToFiniteSegment).DistanceTo(testPoint)
     End Function
-    Public Sub Flip()
-      Dim f As Point3d = From
-      From = [To] : [To] = f
-    End Sub
     Public Function Transform(xform As Transform) As Boolean
       From = xform * From : [To] = xform * [To]
       Return True
@@ -125,11 +115,6 @@ Namespace Rhino.Geometry
         Return IsValid AndAlso T0 = T1
       End Get
     End Property
-    Public ReadOnly Property IsIncreasing As Boolean
-      Get
-        Return IsValid AndAlso T0 < T1
-      End Get
-    End Property
     Public Function ParameterAt(normalizedParameter As Double) As Double
       Return T0 + (T1 - T0) * normalizedParameter
     End Function
@@ -139,11 +124,6 @@ Namespace Rhino.Geometry
     Public Function IncludesParameter(t As Double) As Boolean
       Return Min <= t AndAlso t <= Max
     End Function
-    Public Sub MakeIncreasing()
-      If T0 > T1 Then
-        Dim t As Double = T0 : T0 = T1 : T1 = t
-      End If
-    End Sub
     Public Overrides Function ToString() As String
       Return String.Format(Globalization.CultureInfo.InvariantCulture, "{0} To {1}", T0, T1)
     End Function
@@ -214,10 +194,6 @@ Namespace Rhino.Geometry
       If Not other.IsValid Then Return
       Union(other.Min) : Union(other.Max)
     End Sub
-    Public Shared Function Union(a As BoundingBox, b As BoundingBox) As BoundingBox
-      a.Union(b)
-      Return a
-    End Function
     Public Sub Inflate(amount As Double)
       If Not IsValid Then Return
       Min = Min - New Vector3d(amount, amount, amount) : Max = Max + New Vector3d(amount, amount, amount)

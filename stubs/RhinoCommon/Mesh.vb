@@ -19,11 +19,6 @@ Namespace Rhino.Geometry
         Return C <> D
       End Get
     End Property
-    Public ReadOnly Property IsTriangle As Boolean
-      Get
-        Return C = D
-      End Get
-    End Property
   End Structure
 
   Public Class Mesh

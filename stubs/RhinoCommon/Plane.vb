@@ -88,18 +88,6 @@ Namespace Rhino.Geometry
     Public Function DistanceTo(testPoint As Point3d) As Double
       Return (testPoint - Origin) * ZAxis
     End Function
-    Public Function ValueAt(p As Point3d) As Double
-      Return DistanceTo(p)
-    End Function
-    Public Function RemapToPlaneSpace(ptSample As Point3d, ByRef ptPlane As Point3d) As Boolean
-      Dim d As Vector3d = ptSample - Origin
-      ptPlane = New Point3d(d * XAxis, d * YAxis, d * ZAxis)
-      Return IsValid
-    End Function
-    Public Sub Flip()
-      Dim x As Vector3d = XAxis
-      XAxis = YAxis : YAxis = x : ZAxis = -ZAxis
-    End Sub
     Public Function Rotate(angle As Double, axis As Vector3d) As Boolean
       Return Rotate(angle, axis, Origin)
     End Function

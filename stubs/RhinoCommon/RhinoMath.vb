@@ -15,12 +15,5 @@ Namespace Rhino
       Return degrees * Math.PI / 180.0
     End Function
 
-    Public Shared Function ToDegrees(radians As Double) As Double
-      Return radians * 180.0 / Math.PI
-    End Function
-
-    Public Shared Function Clamp(value As Double, bound1 As Double, bound2 As Double) As Double
-      Return Math.Max(Math.Min(bound1, bound2), Math.Min(Math.Max(bound1, bound2), value))
-    End Function
   End Class
 End Namespace

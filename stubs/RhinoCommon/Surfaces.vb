@@ -168,11 +168,6 @@ Namespace Rhino.Geometry
         Return New BoundingBox(GetCorners())
       End Get
     End Property
-    ''' <summary>The closest point on or in the box.</summary>
-    Public Function ClosestPoint(point As Point3d) As Point3d
-      Dim d As Vector3d = point - Plane.Origin
-      Return Plane.PointAt(Math.Max(X.Min, Math.Min(X.Max, d * Plane.XAxis)), Math.Max(Y.Min, Math.Min(Y.Max, d * Plane.YAxis)), Math.Max(Z.Min, Math.Min(Z.Max, d * Plane.ZAxis)))
-    End Function
     Public Function ToBrep() As Brep
       Return Brep.CreateFromBox(Me)
     End Function

@@ -41,10 +41,6 @@ Namespace Rhino.Geometry
     Public Shared Function Translation(motion As Vector3d) As Transform
       Return FromRows({1, 0, 0, motion.X}, {0, 1, 0, motion.Y}, {0, 0, 1, motion.Z})
     End Function
-    Public Shared Function Scale(anchor As Point3d, scaleFactor As Double) As Transform
-      Dim s As Double = scaleFactor
-      Return FromRows({s, 0, 0, anchor.X * (1 - s)}, {0, s, 0, anchor.Y * (1 - s)}, {0, 0, s, anchor.Z * (1 - s)})
-    End Function
     ''' <summary>Rotation by the right-hand rule about the axis through the centre.</summary>
     Public Shared Function Rotation(angleRadians As Double, rotationAxis As Vector3d, rotationCenter As Point3d) As Transform
       Dim a As Vector3d = rotationAxis

@@ -43,16 +43,10 @@ Namespace Rhino.Geometry
     Public Function DistanceTo(other As Point3d) As Double
       Return (Me - other).Length
     End Function
-    Public Function DistanceToSquared(other As Point3d) As Double
-      Return (Me - other).SquareLength
-    End Function
     Public Sub Transform(xform As Transform)
       Dim p As Point3d = xform * Me
       X = p.X : Y = p.Y : Z = p.Z
     End Sub
-    Public Function EpsilonEquals(other As Point3d, epsilon As Double) As Boolean
-      Return Math.Abs(X - other.X) <= epsilon AndAlso Math.Abs(Y - other.Y) <= epsilon AndAlso Math.Abs(Z - other.Z) <= epsilon
-    End Function
     Public Function CompareTo(other As Point3d) As Integer
       If X <> other.X Then Return X.CompareTo(other.X)
       If Y <> other.Y Then Return Y.CompareTo(other.Y)
@@ -212,14 +206,6 @@ Namespace Rhino.Geometry
       If cos >= cosTol Then Return 1
       If cos <= -cosTol Then Return -1
       Return 0
-    End Function
-    Public Function IsPerpendicularTo(other As Vector3d) As Boolean
-      Return IsPerpendicularTo(other, Math.PI / 180.0)
-    End Function
-    Public Function IsPerpendicularTo(other As Vector3d, angleTolerance As Double) As Boolean
-      Dim l As Double = Length * other.Length
-      If l <= 0 Then Return False
-      Return Math.Abs((Me * other) / l) <= Math.Sin(angleTolerance)
     End Function
     ''' <summary>Sets this vector to one perpendicular to other: the two largest components swapped, one negated, the third zero.</summary>
     Public Function PerpendicularTo(other As Vector3d) As Boolean
