@@ -21,10 +21,13 @@ End Module
 Public Module Runner
   Private Const Usage As String = "Usage: Example [""<component name, nickname or class>"" [Input=value ...] [--init CODE] [--menu ""Item""] [--save FILE] [--open FILE] [--upgrade] [--preview] [--bake]]"
 
+  Private Function LibraryAssembly() As Assembly
+    Return Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "VectorComponents.dll"))
+  End Function
+
   ''' <summary>The library as the host finds it: its info and every object type it can place.</summary>
   Public Function LoadLibrary(ByRef info As GH_AssemblyInfo) As List(Of Type)
-    Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "VectorComponents.dll"))
-    Dim types As Type() = asm.GetExportedTypes()
+    Dim types As Type() = LibraryAssembly().GetExportedTypes()
     info = types.Where(Function(t) GetType(GH_AssemblyInfo).IsAssignableFrom(t) AndAlso Not t.IsAbstract).Select(Function(t) CType(Activator.CreateInstance(t), GH_AssemblyInfo)).FirstOrDefault()
     Return types.Where(Function(t) Not t.IsAbstract AndAlso t.GetConstructor(Type.EmptyTypes) IsNot Nothing AndAlso
                          GetType(GH_DocumentObject).IsAssignableFrom(t)).ToList()
@@ -154,8 +157,7 @@ Public Module Runner
   End Function
 
   Private Function LoadUpgraders() As List(Of IGH_UpgradeObject)
-    Dim asm As Assembly = Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "VectorComponents.dll"))
-    Return asm.GetExportedTypes().Where(Function(t) GetType(IGH_UpgradeObject).IsAssignableFrom(t) AndAlso Not t.IsAbstract AndAlso t.GetConstructor(Type.EmptyTypes) IsNot Nothing).
+    Return LibraryAssembly().GetExportedTypes().Where(Function(t) GetType(IGH_UpgradeObject).IsAssignableFrom(t) AndAlso Not t.IsAbstract AndAlso t.GetConstructor(Type.EmptyTypes) IsNot Nothing).
       Select(Function(t) CType(Activator.CreateInstance(t), IGH_UpgradeObject)).ToList()
   End Function
 

@@ -348,6 +348,7 @@ Namespace Grasshopper.Kernel
       Dim p As IGH_Param = m_owner.Params.Output(paramIndex)
       Dim path As GH_Path = TargetPath(paramIndex)
       If data Is Nothing Then Return False
+      ' An empty list still makes its (empty) branch.
       If p.VolatileData.get_Branch(path) Is Nothing Then p.AddVolatileData(path, 0, Nothing) : p.VolatileData.get_Branch(path).Clear()
       For Each x As Object In data
         p.AddVolatileData(path, -1, x)

@@ -41,11 +41,6 @@ Namespace Rhino.Geometry
         Return Me(0)
       End Get
     End Property
-    Public ReadOnly Property Last As Point3d
-      Get
-        Return Me(Count - 1)
-      End Get
-    End Property
     Public Shadows Function Transform(xform As Transform) As Boolean
       MyBase.Transform(xform)
       Return True
