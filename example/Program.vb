@@ -72,7 +72,10 @@ Public Module Runner
     While i < args.Length
       Dim a As String = args(i)
       Select Case a
-        Case "--init" : i += 1 : CType(component, IGH_InitCodeAware).SetInitCode(args(i))
+        Case "--init"
+          i += 1
+          If Not TypeOf component Is IGH_InitCodeAware Then out.WriteLine("{0} takes no init code", component.Name) : Return 2
+          CType(component, IGH_InitCodeAware).SetInitCode(args(i))
         Case "--menu" : i += 1 : menus.Add(args(i))
         Case "--save" : i += 1 : saveFile = args(i)
         Case "--upgrade" : upgrade = True
@@ -99,7 +102,7 @@ Public Module Runner
         For Each branch In group.Select(Function(v) SplitPath(v)).GroupBy(Function(pv) pv.Key.ToString())
           param.SetPersistentGoo(branch.Where(Function(pv) pv.Value <> "").Select(Function(pv) If(pv.Value = "null", Nothing, CObj(pv.Value))), branch.First().Key)
         Next
-      Catch ex As InvalidCastException
+      Catch ex As Exception When TypeOf ex Is InvalidCastException OrElse TypeOf ex Is FormatException OrElse TypeOf ex Is IndexOutOfRangeException OrElse TypeOf ex Is OverflowException
         out.WriteLine("Input {0}: cannot read '{1}' as {2}", group.Key, String.Join(" ", group), param.Type.Name)
         Return 2
       End Try
@@ -143,7 +146,9 @@ Public Module Runner
       component.BakeGeometry(Rhino.RhinoDoc.ActiveDoc, New Rhino.DocObjects.ObjectAttributes(), ids)
       out.WriteLine("Baked {0} object(s):", ids.Count)
       For Each id As Guid In ids
-        out.WriteLine("  " & GH_Convert.ToText(Rhino.RhinoDoc.ActiveDoc.Objects.FindGeometry(id)))
+        Dim mesh As Rhino.Geometry.Mesh = TryCast(Rhino.RhinoDoc.ActiveDoc.Objects.FindGeometry(id), Rhino.Geometry.Mesh)
+        ' A baked mesh is summed up; its full text form (mesh:...) would run to thousands of numbers.
+        out.WriteLine("  " & If(mesh Is Nothing, GH_Convert.ToText(Rhino.RhinoDoc.ActiveDoc.Objects.FindGeometry(id)), String.Format("Mesh({0} vertices, {1} faces)", mesh.Vertices.Count, mesh.Faces.Count)))
       Next
     End If
 

@@ -306,7 +306,7 @@ Namespace VectorComponents
       ' the middle colour.
       If ival.IsSingleton Then
         'All lengths are the same length, so use the colour at parameter 0.5
-        Dim c As Color = m_gradient.ColourAt(0.5)
+        Dim c As Color = Gradient.ColourAt(0.5)
         For i = 0 To lengths.Count - 1
           m_colours.Add(c)
         Next
@@ -314,7 +314,7 @@ Namespace VectorComponents
       Else
         'Run through and add colours for each length
         For i = 0 To lengths.Count - 1
-          m_colours.Add(m_gradient.ColourAt(ival.NormalizedParameterAt(lengths.Item(i))))
+          m_colours.Add(Gradient.ColourAt(ival.NormalizedParameterAt(lengths.Item(i))))
         Next
       End If
     End Sub

@@ -368,7 +368,8 @@ Namespace Grasshopper.Kernel
         If crv.SpanCount = 1 Then Return "arc:" & ToText(crv.PointAt(t.T0)) & ";" & ToText(crv.PointAt(t.Mid)) & ";" & ToText(crv.PointAt(t.T1))
       End If
       If TypeOf value Is Box Then
-
+        Dim box As BoundingBox = CType(value, Box).BoundingBox
+        Return "box:" & ToText(box.Min) & ";" & ToText(box.Max)
       End If
       If TypeOf value Is Rectangle3d Then
         Dim r As Rectangle3d = CType(value, Rectangle3d)
@@ -377,11 +378,15 @@ Namespace Grasshopper.Kernel
       If TypeOf value Is Brep Then
         Dim b As Brep = CType(value, Brep)
         Dim box As BoundingBox = b.GetBoundingBox(True)
-        Return String.Format("Brep({0} faces, box {1}; {2})", b.Faces.Count, ToText(box.Min), ToText(box.Max))
+        If b.Faces.Count <> 1 Then Return "box:" & ToText(box.Min) & ";" & ToText(box.Max)
+        If TypeOf b.Faces(0).UnderlyingSurface Is NurbsSurface Then Return "sphere:" & ToText(box.Center) & ";" & Num(box.Diagonal.X / 2)
+        Dim u As Interval = b.Faces(0).Domain(0), v As Interval = b.Faces(0).Domain(1)
+        Return "rect:" & ToText(b.Faces(0).PointAt(u.T0, v.T0)) & ";" & ToText(b.Faces(0).PointAt(u.T1, v.T1))
       End If
       If TypeOf value Is Mesh Then
         Dim m As Mesh = CType(value, Mesh)
-        Return String.Format("Mesh({0} vertices, {1} faces)", m.Vertices.Count, m.Faces.Count)
+        Return "mesh:" & String.Join(";", m.Vertices.Select(Function(p) ToText(New Point3d(p)))) & "|" &
+          String.Join(";", m.Faces.Select(Function(f) If(f.IsQuad, String.Format("{0},{1},{2},{3}", f.A, f.B, f.C, f.D), String.Format("{0},{1},{2}", f.A, f.B, f.C))))
       End If
       If TypeOf value Is DateTime Then Return CType(value, DateTime).ToString("yyyy-MM-dd HH:mm:ss", Inv)
       Return Convert.ToString(value, Inv)

@@ -121,9 +121,6 @@ Namespace Rhino.Geometry
     Public Function NormalizedParameterAt(intervalParameter As Double) As Double
       Return (intervalParameter - T0) / (T1 - T0)
     End Function
-    Public Function IncludesParameter(t As Double) As Boolean
-      Return Min <= t AndAlso t <= Max
-    End Function
     Public Overrides Function ToString() As String
       Return String.Format(Globalization.CultureInfo.InvariantCulture, "{0} To {1}", T0, T1)
     End Function

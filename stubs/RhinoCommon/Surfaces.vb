@@ -260,11 +260,11 @@ Namespace Rhino.Geometry
     Public Overrides Function ClosestPoint(testPoint As Point3d, ByRef u As Double, ByRef v As Double) As Boolean
       Return m_surface.ClosestPoint(testPoint, u, v)
     End Function
-    ''' <summary>Interior inside the domain, Boundary on its edge, Exterior outside.</summary>
+    ''' <summary>Interior inside the domain, Boundary on its edge (within RhinoMath.ZeroTolerance), Exterior outside.</summary>
     Public Function IsPointOnFace(u As Double, v As Double) As PointFaceRelation
-      Dim a As Interval = Domain(0), b As Interval = Domain(1)
-      If Not a.IncludesParameter(u) OrElse Not b.IncludesParameter(v) Then Return PointFaceRelation.Exterior
-      If u = a.Min OrElse u = a.Max OrElse v = b.Min OrElse v = b.Max Then Return PointFaceRelation.Boundary
+      Dim a As Interval = Domain(0), b As Interval = Domain(1), tol As Double = RhinoMath.ZeroTolerance
+      If u < a.Min - tol OrElse u > a.Max + tol OrElse v < b.Min - tol OrElse v > b.Max + tol Then Return PointFaceRelation.Exterior
+      If u <= a.Min + tol OrElse u >= a.Max - tol OrElse v <= b.Min + tol OrElse v >= b.Max - tol Then Return PointFaceRelation.Boundary
       Return PointFaceRelation.Interior
     End Function
     Public Overrides Function GetBoundingBox(accurate As Boolean) As BoundingBox

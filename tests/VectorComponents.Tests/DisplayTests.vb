@@ -53,6 +53,14 @@ Public Class DisplayTests
   End Sub
 
   <Fact>
+  Public Sub VectorDisplayOpenedWithoutGradientUsesTheDefault()
+    Dim file As String = Path.GetTempFileName()
+    IO.File.WriteAllText(file, "item ApplyGradient True" & vbLf)
+    Dim text As String = Solve("Vector Display", "--open", file, "A=0,0,0", "A=0,0,0", "V=2,0,0", "V=4,0,0", "--preview")
+    Assert.Equal({"DrawArrow(0,0,0 -> 2,0,0, colour 255,0,0)", "DrawArrow(0,0,0 -> 4,0,0, colour 124,252,0)"}, Calls(text, "Shaded preview"))
+  End Sub
+
+  <Fact>
   Public Sub VectorDisplayExSkipsEmptyItems()
     Dim text As String = Solve("Vector Display Ex", "P=1,1,1", "V=0,0,-5", "C=Red", "W=3", "P=0,0,0", "V=0,0,0", "--preview")
     Assert.Contains("Clipping box: 1,1,-4 to 1,1,1", text)

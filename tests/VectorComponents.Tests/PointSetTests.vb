@@ -117,11 +117,12 @@ Public Class PointSetTests
   <Fact>
   Public Sub PullPointSettingIsSavedAndRead()
     Dim file As String = Path.GetTempFileName()
-    Solve("Pull Point", "P=0,0,0", "G=3,4,0", "--menu", "Closest Only", "--save", file)
+    Solve("Pull Point", "P=1,0.5,2", "G=3,4,0", "G=box:0,0,0;2,2,1", "G=mesh:0,0,0;2,0,0;0,2,0|0,1,2", "--menu", "Closest Only", "--save", file)
     Assert.Contains("item ClosestOnly False", IO.File.ReadAllText(file))
-    Dim text As String = Solve("Pull Point", "--open", file, "G=3,4,0", "G=0,1,0")
+    ' The saved point, box and mesh inputs read back.
+    Dim text As String = Solve("Pull Point", "--open", file)
     Assert.Contains("Message: All", text)
-    Assert.Equal({"3,4,0", "0,1,0"}, Values(text, "P"))
+    Assert.Equal({"3,4,0", "1,0.5,1", "1,0.5,0"}, Values(text, "P"))
   End Sub
 
   <Fact>
