@@ -146,9 +146,10 @@ Public Module Runner
       component.BakeGeometry(Rhino.RhinoDoc.ActiveDoc, New Rhino.DocObjects.ObjectAttributes(), ids)
       out.WriteLine("Baked {0} object(s):", ids.Count)
       For Each id As Guid In ids
-        Dim mesh As Rhino.Geometry.Mesh = TryCast(Rhino.RhinoDoc.ActiveDoc.Objects.FindGeometry(id), Rhino.Geometry.Mesh)
+        Dim geometry As Object = Rhino.RhinoDoc.ActiveDoc.Objects.FindGeometry(id)
+        Dim mesh As Rhino.Geometry.Mesh = TryCast(geometry, Rhino.Geometry.Mesh)
         ' A baked mesh is summed up; its full text form (mesh:...) would run to thousands of numbers.
-        out.WriteLine("  " & If(mesh Is Nothing, GH_Convert.ToText(Rhino.RhinoDoc.ActiveDoc.Objects.FindGeometry(id)), String.Format("Mesh({0} vertices, {1} faces)", mesh.Vertices.Count, mesh.Faces.Count)))
+        out.WriteLine("  " & If(mesh Is Nothing, GH_Convert.ToText(geometry), String.Format("Mesh({0} vertices, {1} faces)", mesh.Vertices.Count, mesh.Faces.Count)))
       Next
     End If
 

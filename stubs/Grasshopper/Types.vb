@@ -378,7 +378,7 @@ Namespace Grasshopper.Kernel
       If TypeOf value Is Brep Then
         Dim b As Brep = CType(value, Brep)
         Dim box As BoundingBox = b.GetBoundingBox(True)
-        If b.Faces.Count <> 1 Then Return "box:" & ToText(box.Min) & ";" & ToText(box.Max)
+        If b.Faces.Count <> 1 Then Return ToText(New Box(box))
         If TypeOf b.Faces(0).UnderlyingSurface Is NurbsSurface Then Return "sphere:" & ToText(box.Center) & ";" & Num(box.Diagonal.X / 2)
         Dim u As Interval = b.Faces(0).Domain(0), v As Interval = b.Faces(0).Domain(1)
         Return "rect:" & ToText(b.Faces(0).PointAt(u.T0, v.T0)) & ";" & ToText(b.Faces(0).PointAt(u.T1, v.T1))
