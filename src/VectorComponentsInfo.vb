@@ -15,7 +15,7 @@ Partial Public Class VectorComponentsInfo
 	End Property
 
 	'Return a 24x24 pixel bitmap to represent this GHA library.
-	Protected Overrides ReadOnly Property Icon As System.Drawing.Bitmap
+	Public Overrides ReadOnly Property Icon As System.Drawing.Bitmap
 		Get
 			' Nothing means this library supplies no icon of its own.
 			Return Nothing

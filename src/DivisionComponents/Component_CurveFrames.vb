@@ -60,9 +60,9 @@ Public Class Component_CurveFrames
                     Else
                         Dim tangent As Rhino.Geometry.Vector3d = crv.TangentAt(t)
                         Dim normal As New Rhino.Geometry.Vector3d(0, 0, 1)
-                        ' Only a tangent exactly equal to world Z switches the helper axis to
+                        ' A tangent parallel to world Z, up or down, switches the helper axis to
                         ' world X.
-                        If (normal = tangent) Then normal = New Rhino.Geometry.Vector3d(1, 0, 0)
+                        If (tangent.IsParallelTo(normal) <> 0) Then normal = New Rhino.Geometry.Vector3d(1, 0, 0)
                         ' The cross product is perpendicular to the tangent and serves as the
                         ' plane's Y direction. For example, tangent (1,0,0) crossed with (0,0,1)
                         ' gives (0,-1,0).

@@ -78,7 +78,7 @@ Public Class Component_DivideCurve
     ''' <returns>List of division items</returns>
     Private Function Compute(crv As Curve, count As Integer, split As Boolean) As List(Of DivisionItem)
         ' The capacity covers the regular division only; kink items grow the list past it.
-        Dim items As New List(Of DivisionItem)(count)
+        Dim items As New List(Of DivisionItem)(Math.Max(count, 0))
 
         ' With a count of zero or less the regular division is skipped, so a true Kinks input
         ' yields kink points only.
@@ -88,6 +88,8 @@ Public Class Component_DivideCurve
             ' With ends included, the start parameter is always present. The points in p pair
             ' index for index with the parameters in t, so p(i) belongs to t(i).
             t = crv.DivideByCount(count, True, p)
+            ' A failed division adds no division items.
+            If t Is Nothing Then t = New Double() {}
             For i As Integer = 0 To t.Length - 1
                 Dim k As Double = t(i)
                 Dim item As New DivisionItem()

@@ -83,6 +83,15 @@ Public Class Component_DivideCurveDeviation
             ' Ends are included, so consecutive parameters bound the segments. For example, a
             ' count of 4 on an open curve gives 5 parameters and 4 segments.
             Dim Parameters() As Double = crv.DivideByCount(count, True)
+            If (Parameters Is Nothing) Then
+                AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "Curve division failed")
+                Return
+            End If
+            ' A closed curve gives no parameter for its end, so the closing segment gets one here.
+            If (crv.IsClosed) Then
+                ReDim Preserve Parameters(Parameters.Length)
+                Parameters(Parameters.Length - 1) = crv.Domain.T1
+            End If
             ' The capacity is one more than the number of segments built.
             Dim Segments As List(Of Segment) = New List(Of Segment)(Parameters.Length)
             'Segmentize the total length of the curve

@@ -17,9 +17,9 @@ Namespace DivisionComponents
         End Sub
 
         Protected Overrides Sub RegisterOutputParams(pManager As GH_Component.GH_OutputParamManager)
-            pManager.AddPointParameter("Points", "P", "Division points", GH_ParamAccess.item)
-            pManager.AddVectorParameter("Tangents", "T", "Tangent vectors at division points", GH_ParamAccess.item)
-            pManager.AddNumberParameter("Parameters", "t", "Parameter values at division points", GH_ParamAccess.item)
+            pManager.AddPointParameter("Points", "P", "Division points", GH_ParamAccess.list)
+            pManager.AddVectorParameter("Tangents", "T", "Tangent vectors at division points", GH_ParamAccess.list)
+            pManager.AddNumberParameter("Parameters", "t", "Parameter values at division points", GH_ParamAccess.list)
         End Sub
 
         Protected Overrides Sub SolveInstance(iData As IGH_DataAccess)
@@ -52,11 +52,15 @@ Namespace DivisionComponents
                 Return
             End If
 
+            Dim points As New List(Of Point3d)
+            Dim tangents As New List(Of Vector3d)
             For Each t As Double In par
-                iData.SetData(0, curve.PointAt(t))
-                iData.SetData(1, curve.TangentAt(t))
-                iData.SetData(2, t)
+                points.Add(curve.PointAt(t))
+                tangents.Add(curve.TangentAt(t))
             Next
+            iData.SetDataList(0, points)
+            iData.SetDataList(1, tangents)
+            iData.SetDataList(2, par)
         End Sub
 
         Protected Overrides ReadOnly Property Icon As Drawing.Bitmap

@@ -46,8 +46,8 @@ Public Class Component_CurvePerpendicular_OBSOLETE
     End Sub
 
     Protected Overrides Sub RegisterOutputParams(pManager As GH_Component.GH_OutputParamManager)
-        pManager.AddPlaneParameter("Frames", "F", "Curvature frames", GH_ParamAccess.item)
-        pManager.AddNumberParameter("Parameters", "t", "Parameter values at division points", GH_ParamAccess.item)
+        pManager.AddPlaneParameter("Frames", "F", "Curvature frames", GH_ParamAccess.list)
+        pManager.AddNumberParameter("Parameters", "t", "Parameter values at division points", GH_ParamAccess.list)
     End Sub
 
     Protected Overrides Sub SolveInstance(DA As IGH_DataAccess)
@@ -68,14 +68,16 @@ Public Class Component_CurvePerpendicular_OBSOLETE
         ' Solve division parameters and perpendicular frames
         Dim par As Double() = crv.DivideByCount(nDiv, True)
         If par Is Nothing Then Return
+        Dim frames As New List(Of Plane)
         For Each t As Double In par
             ' Extract data
             Dim frm As New Plane(crv.PointAt(t), crv.TangentAt(t))
 
             ' Set data
-            DA.SetData(0, frm)
-            DA.SetData(1, t)
+            frames.Add(frm)
         Next
+        DA.SetDataList(0, frames)
+        DA.SetDataList(1, par)
     End Sub
 End Class
 
@@ -449,6 +451,7 @@ Public Class Component_DivideSurface
                     pt.Add(Nothing)
                     nm.Add(Nothing)
                     uv.Add(Nothing)
+                    Continue For
                 Else
                     pt.Add(New GH_Point(p))
 

@@ -59,7 +59,7 @@ Namespace GridComponents
         End Sub
 
         Protected Overrides Sub RegisterOutputParams(ByVal pManager As GH_Component.GH_OutputParamManager)
-            pManager.AddRectangleParameter("Cells", "C", "Grid cell outlines", GH_ParamAccess.item)
+            pManager.AddRectangleParameter("Cells", "C", "Grid cell outlines", GH_ParamAccess.tree)
             pManager.AddPointParameter("Points", "P", "Points at grid corners", GH_ParamAccess.tree)
             pManager.HideParameter(1)
         End Sub

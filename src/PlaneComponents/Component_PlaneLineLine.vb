@@ -63,7 +63,13 @@ Public Class Component_PlaneLineLine
 
             ' B's position is ignored here. Reversing B flips the Y side and with it the plane
             ' normal.
-            DA.SetData(0, New Plane(A.From, A.Direction, B.Direction))
+            Dim pl As New Plane(A.From, A.Direction, B.Direction)
+            ' Parallel directions span no plane.
+            If Not pl.IsValid Then
+              AddRuntimeMessage(GH_RuntimeMessageLevel.Error, "Lines are parallel, plane orientation is undefined")
+              Return
+            End If
+            DA.SetData(0, pl)
 
           End If
         End If

@@ -77,12 +77,14 @@ Public Class Component_DotDisplay
 #Region "Geometric Properties"
   Protected Overrides Sub BeforeSolveInstance()
     ' A new id makes any background build still running stop at its next check.
-    Me.m_processId = Guid.NewGuid()
+    SyncLock Me
+      Me.m_processId = Guid.NewGuid()
 
-    If Me.m_displayMesh IsNot Nothing Then
-      Me.m_displayMesh.Dispose()
-      Me.m_displayMesh = Nothing
-    End If
+      If Me.m_displayMesh IsNot Nothing Then
+        Me.m_displayMesh.Dispose()
+        Me.m_displayMesh = Nothing
+      End If
+    End SyncLock
 
     Me.m_dots = New List(Of Dot)()
     Me.m_clippingbox = BoundingBox.Empty
@@ -105,7 +107,7 @@ Public Class Component_DotDisplay
       ' competing with the interface.
       thread.IsBackground = True
       thread.Priority = Threading.ThreadPriority.Lowest
-      thread.Start()
+      thread.Start(Me.m_processId)
     End If
   End Sub
 
@@ -133,9 +135,9 @@ Public Class Component_DotDisplay
   End Sub
 
   ' Build beautiful geometry asynchronously
-  Private Sub CreateMesh()
-    ' Uses the solution id current when the thread runs.
-    Me.CreateMesh(30, Me.m_processId, True)
+  Private Sub CreateMesh(id As Object)
+    ' Uses the id of the solution that started the thread.
+    Me.CreateMesh(30, DirectCast(id, Guid), True)
   End Sub
 
   Private Sub CreateMesh(density As Integer, id As Guid, redraw As Boolean)
@@ -167,7 +169,14 @@ Public Class Component_DotDisplay
       Next
     End If
 
-    Me.m_displayMesh = combined
+    ' The id is checked again together with the store, so a newer solution's cleared mesh stays.
+    SyncLock Me
+      If Me.m_processId <> id Then
+        If combined IsNot Nothing Then combined.Dispose()
+        Return
+      End If
+      Me.m_displayMesh = combined
+    End SyncLock
     If redraw Then
       ' Only the background build asks for a redraw, and it is marshalled to the UI thread.
       Rhino.RhinoApp.InvokeOnUiThread(New Action(AddressOf Rhino.RhinoDoc.ActiveDoc.Views.Redraw))

@@ -208,7 +208,7 @@ Public Class Component_PopulateSphere_OBSOLETE
                           ByVal dampen As Double) As P()
     Dim delta(A.Length - 1) As P
     For i As Integer = 0 To A.Length - 1
-      delta(i) = New P(B(i), A(i))
+      delta(i) = New P(A(i), B(i))
       delta(i).Mul(dampen)
     Next
     Return (delta)

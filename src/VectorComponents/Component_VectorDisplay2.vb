@@ -57,12 +57,12 @@ Namespace VectorComponents
       Dim point As Point3d = Point3d.Unset
       Dim vector As Vector3d = Vector3d.Unset
       Dim colour As Color = Color.Black
-      Dim width As Integer = 1
+      Dim width As Integer = 2
       ' A missing point or vector skips the item; colour and width fall back to black and 2.
       If (Not DA.GetData(0, point)) Then Return
       If (Not DA.GetData(1, vector)) Then Return
-      If (Not DA.GetData(2, colour)) Then Return
-      If (Not DA.GetData(3, width)) Then Return
+      DA.GetData(2, colour)
+      DA.GetData(3, width)
       If Not point.IsValid Then Return
       If Not vector.IsValid Then Return
       If vector.IsZero Then Return

@@ -269,10 +269,10 @@ Namespace VectorComponents
     
       'Check for identical or opposite vectors (within tolerance) to avoid
       'tiny errors ending up causing us to get the oriented angle backwards
-      If Math.Abs(angle) < 1.0e-32 Then
+      If Math.Abs(angle) < 1.0e-6 Then
         Return 0
 
-      ElseIf Math.Abs(angle - Math.PI) < 1.0e-32 Then
+      ElseIf Math.Abs(angle - Math.PI) < 1.0e-6 Then
         Return Math.PI
 
       Else

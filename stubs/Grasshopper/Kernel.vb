@@ -50,7 +50,7 @@ Namespace Grasshopper.Kernel
         Return "Unnamed"
       End Get
     End Property
-    Protected Overridable ReadOnly Property Icon As Bitmap
+    Public Overridable ReadOnly Property Icon As Bitmap
       Get
         Return Nothing
       End Get

@@ -33,6 +33,8 @@ Public Class GridTests
     Assert.Equal({"{0;0;0}[0] 10,0,0", "{0;0;0}[1] 9,0,0", "{0;0;0}[2] 8,0,0", "{0;0;1}[0] 10,3,0", "{0;0;1}[1] 9,3,0", "{0;0;1}[2] 8,3,0"}, Items(text, "P"))
     ' The init code sets both extents.
     Assert.Equal(9, Values(Solve("Component_RectangularGrid", "--init", "3"), "C").Count)
+    ' Rectangular and Square hand their cells on as a tree.
+    Assert.DoesNotContain("C (Cells, item", Solve())
   End Sub
 
   <Fact>

@@ -64,8 +64,8 @@ Public Class PopulateTests
   <Fact>
   Public Sub SphericalCloud()
     Dim text As String = Solve("Spherical Cloud", "N=3")
-    Assert.Equal({"1.0430952918,7.9474171393,-5.9791732728", "-3.6873192987,1.1849382252,9.2195226445", "2.5387793183,-9.1320895012,-3.1874034754"}, Values(text, "C"))
-    Assert.Equal("0.1043095292,0.7947417139,-0.5979173273", Values(text, "N")(0))
+    Assert.Equal({"1.1057856333,7.9820541935,-5.9214904362", "-3.7486389597,1.1020689635,9.2050611051", "2.6011576234,-9.0833608021,-3.2751390133"}, Values(text, "C"))
+    Assert.Equal("0.1105785633,0.7982054193,-0.5921490436", Values(text, "N")(0))
   End Sub
 
   <Fact>
