@@ -245,7 +245,6 @@ Namespace Grasshopper.Kernel
     Private m_branch, m_item, m_iteration As Integer
     Private m_path As New GH_Path(0)
     Private m_graft As Boolean
-    Private ReadOnly m_lastSet As New Dictionary(Of Integer, KeyValuePair(Of Integer, Integer))
 
     Public Sub New(owner As GH_Component)
       m_owner = owner
@@ -329,18 +328,8 @@ Namespace Grasshopper.Kernel
       Return If(m_owner.Params.Output(paramIndex).Access = GH_ParamAccess.item, m_item, 0)
     End Function
 
-    ''' <summary>An item output keeps one value per iteration: a second SetData in the same iteration replaces the first.</summary>
     Public Function SetData(paramIndex As Integer, data As Object) As Boolean Implements IGH_DataAccess.SetData
       Dim p As IGH_Param = m_owner.Params.Output(paramIndex)
-      If p.Access = GH_ParamAccess.item Then
-        Dim last As KeyValuePair(Of Integer, Integer)
-        If m_lastSet.TryGetValue(paramIndex, last) AndAlso last.Key = m_iteration Then
-          p.AddVolatileData(TargetPath(paramIndex), last.Value, data)
-          Return True
-        End If
-        Dim branch As IList = p.VolatileData.get_Branch(TargetPath(paramIndex))
-        m_lastSet(paramIndex) = New KeyValuePair(Of Integer, Integer)(m_iteration, If(branch Is Nothing, 0, branch.Count))
-      End If
       p.AddVolatileData(TargetPath(paramIndex), -1, data)
       Return True
     End Function
