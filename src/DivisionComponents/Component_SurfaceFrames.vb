@@ -62,8 +62,8 @@ Namespace DivisionComponents
 
             ' Steps are taken from the face's own domain, not from 0 to 1. For example, a domain
             ' of 0 to 20 with U = 10 gives u_step = 2.
-            Dim domU As Interval = CType(srf.Face, Surface).Domain(0)
-            Dim domV As Interval = CType(srf.Face, Surface).Domain(1)
+            Dim domU As Interval = srf.Face.Domain(0)
+            Dim domV As Interval = srf.Face.Domain(1)
 
             Dim u_step As Double = domU.Length / fu.Value
             Dim v_step As Double = domV.Length / fv.Value
@@ -93,7 +93,7 @@ Namespace DivisionComponents
                         Dim tstPlane As Plane
                         ' If FrameAt fails, the sample is left out of both lists, so frames and uv
                         ' values stay index-aligned.
-                        If CType(srf.Face, Surface).FrameAt(i, j, tstPlane) Then
+                        If srf.Face.FrameAt(i, j, tstPlane) Then
                             line_points.Add(New GH_Plane(tstPlane))
                             ' The uv output stores u in X and v in Y, and Z is always 0.
                             line_points_param.Add(New GH_Point(New Point3d(i, j, 0)))

@@ -149,7 +149,7 @@ Namespace PointComponents
                     If param.PersistentDataCount > 1 Then
                         use_new_component = False
                     ElseIf param.PersistentDataCount = 1 Then
-                        Dim ghp As Types.GH_Plane = CType(param.PersistentData.FirstItem(True), Types.GH_Plane)
+                        Dim ghp As Types.GH_Plane = param.PersistentData.FirstItem(True)
 
                         ' A single stored WorldXY plane matches plain XYZ, since
                         ' WorldXY.PointAt(x,y,z) is (x,y,z).

@@ -52,7 +52,7 @@ Namespace PointComponents
       ' Negative or invalid thresholds raise a warning and fall back to e times 1e-12.
       If threshold < 0 OrElse Not RhinoMath.IsValidDouble(threshold) Then
         Me.AddRuntimeMessage(GH_RuntimeMessageLevel.Warning, "Distance threshold must be a positive value")
-        threshold = CType(Math.E, Double) * 0.000000000001
+        threshold = Math.E * 0.000000000001
       End If
 
       ' Zero or tiny thresholds are silently raised to e times 1e-12 (about 2.7e-12), so only

@@ -134,7 +134,7 @@ Namespace PointComponents
           Dim mag As Double = V.Length
           If mag < 1.0E-64 Then
             ' For a coincident pair only point i gets a random integer kick, each axis in -10..9.
-            MVMNT(i) += New Vector3d(CType(R.Next(-10, 10), Double), CType(R.Next(-10, 10), Double), CType(R.Next(-10, 10), Double))
+            MVMNT(i) += New Vector3d(R.Next(-10, 10), R.Next(-10, 10), R.Next(-10, 10))
           Else
             ' Dividing by mag cubed leaves the unit direction scaled by 1/d squared, so at d = 2
             ' the push is 0.25, applied equal and opposite to the pair.

@@ -49,7 +49,7 @@ Namespace PointComponents
             If WireAllowed Then
                 Menu_AppendWireDisplay(menu)
                 Menu_AppendDisconnectWires(menu)
-                GH_DocumentObject.Menu_AppendSeparator(CType(menu, ToolStrip))
+                GH_DocumentObject.Menu_AppendSeparator(menu)
             End If
 
 
@@ -61,24 +61,24 @@ Namespace PointComponents
             End If
 
             Dim Item As Windows.Forms.ToolStripMenuItem = _
-            GH_DocumentObject.Menu_AppendItem(CType(menu, ToolStrip), "Set Mask", Nothing, (Me.SourceCount = 0))
-            Dim x As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "X", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.X))
-            Dim y As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "Y", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.Y))
-            Dim z As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "Z", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.Z))
-            GH_DocumentObject.Menu_AppendSeparator(CType(Item.DropDown, ToolStrip))
-            Dim xy As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "XY", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.XY))
-            Dim xz As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "XZ", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.XZ))
-            Dim yx As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "YX", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.YX))
-            Dim yz As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "YZ", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.YZ))
-            Dim zx As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "ZX", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.ZX))
-            Dim zy As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "ZY", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.ZY))
-            GH_DocumentObject.Menu_AppendSeparator(CType(Item.DropDown, ToolStrip))
-            Dim xyz As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "XYZ", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.XYZ))
-            Dim xzy As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "XZY", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.XZY))
-            Dim yxz As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "YXZ", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.YXZ))
-            Dim yzx As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "YZX", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.YZX))
-            Dim zxy As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "ZXY", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.ZXY))
-            Dim zyx As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(CType(Item.DropDown, ToolStrip), "ZYX", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.ZYX))
+            GH_DocumentObject.Menu_AppendItem(menu, "Set Mask", Nothing, (Me.SourceCount = 0))
+            Dim x As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "X", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.X))
+            Dim y As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "Y", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.Y))
+            Dim z As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "Z", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.Z))
+            GH_DocumentObject.Menu_AppendSeparator(Item.DropDown)
+            Dim xy As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "XY", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.XY))
+            Dim xz As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "XZ", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.XZ))
+            Dim yx As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "YX", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.YX))
+            Dim yz As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "YZ", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.YZ))
+            Dim zx As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "ZX", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.ZX))
+            Dim zy As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "ZY", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.ZY))
+            GH_DocumentObject.Menu_AppendSeparator(Item.DropDown)
+            Dim xyz As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "XYZ", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.XYZ))
+            Dim xzy As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "XZY", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.XZY))
+            Dim yxz As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "YXZ", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.YXZ))
+            Dim yzx As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "YZX", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.YZX))
+            Dim zxy As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "ZXY", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.ZXY))
+            Dim zyx As Windows.Forms.ToolStripMenuItem = GH_DocumentObject.Menu_AppendItem(Item.DropDown, "ZYX", AddressOf Menu_MaskClicked, True, (CurrentMask = CoordinateMask.ZYX))
             ' The click handler reads the mask back from Tag. Any item added above without a Tag
             ' set here would do nothing when clicked.
             x.Tag = CoordinateMask.X
@@ -97,7 +97,7 @@ Namespace PointComponents
             zxy.Tag = CoordinateMask.ZXY
             zyx.Tag = CoordinateMask.ZYX
 
-            GH_DocumentObject.Menu_AppendSeparator(CType(menu, ToolStrip))
+            GH_DocumentObject.Menu_AppendSeparator(menu)
             Menu_AppendDestroyPersistent(menu)
             Menu_AppendInternaliseData(menu)
             Menu_AppendExtractParameter(menu)
