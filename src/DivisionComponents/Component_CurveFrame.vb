@@ -45,10 +45,10 @@ Public Class Component_CurveFrame
 
                 Dim tangent As Rhino.Geometry.Vector3d = crv.TangentAt(t)
 
-                Dim normal As New Rhino.Geometry.Vector3d(0, 0, 1)
+                Dim normal As Rhino.Geometry.Vector3d = Rhino.Geometry.Vector3d.ZAxis
                 'Fail condition
                 If (tangent.IsParallelTo(normal) <> 0) Then
-                    normal = New Rhino.Geometry.Vector3d(1, 0, 0)
+                    normal = Rhino.Geometry.Vector3d.XAxis
                 End If
 
                 ' For example, tangent (0,0,1) crossed with helper (1,0,0) gives (0,1,0), which is

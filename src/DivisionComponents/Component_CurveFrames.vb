@@ -59,10 +59,10 @@ Public Class Component_CurveFrames
                         paramList.Add(t)
                     Else
                         Dim tangent As Rhino.Geometry.Vector3d = crv.TangentAt(t)
-                        Dim normal As New Rhino.Geometry.Vector3d(0, 0, 1)
+                        Dim normal As Rhino.Geometry.Vector3d = Rhino.Geometry.Vector3d.ZAxis
                         ' A tangent parallel to world Z, up or down, switches the helper axis to
                         ' world X.
-                        If (tangent.IsParallelTo(normal) <> 0) Then normal = New Rhino.Geometry.Vector3d(1, 0, 0)
+                        If (tangent.IsParallelTo(normal) <> 0) Then normal = Rhino.Geometry.Vector3d.XAxis
                         ' The cross product is perpendicular to the tangent and serves as the
                         ' plane's Y direction. For example, tangent (1,0,0) crossed with (0,0,1)
                         ' gives (0,-1,0).

@@ -110,7 +110,7 @@ Namespace PlaneComponents
             Dim z As Vector3d = B.ZAxis
             ' With a tolerance of about 88.2 degrees, 1 or -1 covers nearly all normals. Only
             ' z-axes within about 1.8 degrees of perpendicular reach case 0.
-            Select Case A.ZAxis.IsParallelTo(B.ZAxis, 1.5393804002589986)
+            Select Case A.ZAxis.IsParallelTo(B.ZAxis, 0.49 * Math.PI)
                 Case 0
                     Dim xform As Transform = Transform.Rotation(A.ZAxis, B.ZAxis, B.Origin)
                     x = A.XAxis

@@ -264,8 +264,8 @@ Namespace PointComponents
     End Function
 
     Public Overrides Function Read(reader As GH_IReader) As Boolean
-      ' 3 is Average, which is kept when the file has no "CullMode" value.
-      Dim tmp As Integer = 3
+      ' Average is kept when the file has no "CullMode" value.
+      Dim tmp As Integer = CullMode.Average
       reader.TryGetInt32("CullMode", tmp)
       Me.m_mode = DirectCast(tmp, CullMode)
       Me.UpdateMessage()

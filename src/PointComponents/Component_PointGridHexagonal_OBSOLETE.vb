@@ -44,7 +44,7 @@ Namespace PointComponents
                 Dim grid_centers As New List(Of GH_Plane)
 
                 Dim oHex As New GH_Hexagon
-                oHex.HorizontalHexagon(iBase, New Point3d(0, 0, 0), iSize)
+                oHex.HorizontalHexagon(iBase, Point3d.Origin, iSize)
                 AddHexagonToLists(oHex, point_grid, grid_cells, grid_centers)
 
                 If r > 1 Then
@@ -52,9 +52,9 @@ Namespace PointComponents
                         ' For ring i, w = 3(i−1)S and h = w·tan 30°. With S = 1 and i = 2, w = 3
                         ' and h ≈ 1.732.
                         Dim w As Double = 3 * (i - 1) * iSize
-                        Dim h As Double = w * Math.Tan(0.5235987755982988) '30 degrees in radians = pi / 6
+                        Dim h As Double = w * Math.Tan(Math.PI / 6) '30 degrees in radians
                         Dim d2 As New GH_Hexagon
-                        d2.VerticalHexagon(iBase, New Point3d(0, 0, 0), h)
+                        d2.VerticalHexagon(iBase, Point3d.Origin, h)
                         Dim lst As List(Of Point3d) = d2.Divide((i - 1))
                         For Each pt As Point3d In lst
                             Dim u, v As Double

@@ -212,21 +212,21 @@ Public Class CoordinateMaskType
             reader.TryGetInt32("Mask", tmpmask)
 
             Select Case (tmpmask)
-                Case &H0
+                Case CoordinateMaskLegacy.None
                     m_value = CoordinateMask.Unset
-                Case &H1
+                Case CoordinateMaskLegacy.X
                     m_value = CoordinateMask.X
-                Case &H2
+                Case CoordinateMaskLegacy.Y
                     m_value = CoordinateMask.Y
-                Case &H4
+                Case CoordinateMaskLegacy.Z
                     m_value = CoordinateMask.Z
-                Case &H3
+                Case CoordinateMaskLegacy.XY
                     m_value = CoordinateMask.XY
-                Case &H5
+                Case CoordinateMaskLegacy.XZ
                     m_value = CoordinateMask.XZ
-                Case &H6
+                Case CoordinateMaskLegacy.YZ
                     m_value = CoordinateMask.YZ
-                Case &H7
+                Case CoordinateMaskLegacy.XYZ
                     m_value = CoordinateMask.XYZ
             End Select
             Return True

@@ -50,7 +50,7 @@ Public Class GH_Hexagon
     ReDim Me.m_C(0 To 5)
 
     For i As Integer = 0 To Me.m_C.Length - 1
-      Me.m_C(i) = New Point3d(0, 0, 0)
+      Me.m_C(i) = Point3d.Origin
     Next i
   End Sub
 #End Region
