@@ -63,10 +63,6 @@ Public Class Component_DotDisplay
     pManager.AddNumberParameter("Size", "S", "Dot size", GH_ParamAccess.item, 1.0)
 
     pManager.HideParameter(0)
-    AssignMolecule1()
-  End Sub
-
-  Private Sub AssignMolecule1()
   End Sub
 
 
@@ -183,15 +179,7 @@ Public Class Component_DotDisplay
     End If
   End Sub
 
-  Private _Greedy As Boolean
   Public Property Greedy As Boolean
-    Get
-      Return _Greedy
-    End Get
-    Set(value As Boolean)
-      _Greedy = value
-    End Set
-  End Property
 
 
   Private Sub UpdateMessage()
