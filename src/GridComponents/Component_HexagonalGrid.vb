@@ -74,21 +74,19 @@ Namespace GridComponents
 				' index.
 				Dim loopPath As GH_Path = New GH_Path(DA.ParameterTargetPath(0))
 				loopPath = loopPath.AppendElement(DA.ParameterTargetIndex(0))
-				Dim lastLoop As Integer = -1
-				For loop_ As Integer = 0 To (Ex -1)
-					lastLoop += 1
+				For column As Integer = 0 To Ex - 1
 					' Odd columns shift up by half a cell height so they interlock with the
 					' columns beside them.
-					Dim y As Double = Grasshopper.Utility.TernaryIf(Of Double)(loop_ Mod 2 = 0, 0.0, cellHeight)
+					Dim y As Double = Grasshopper.Utility.TernaryIf(Of Double)(column Mod 2 = 0, 0.0, cellHeight)
 					' Columns are 1.5*size apart, so neighbouring hexagons share a slanted edge.
 					' Size 1 puts column centres at x = 0, 1.5 and 3.
-					Dim x As Double = (1.5 * CDbl(loop_)) * size
+					Dim x As Double = 1.5 * column * size
 					Dim segmentCurves As New List(Of GH_Curve)()
 					Dim segmentPoints As New List(Of GH_Point)()
 					For segment As Integer = 0 To (Ey -1)
 						' Rows are one full cell height apart, so cells in a column share their
 						' horizontal edges.
-						Dim c As Double = (CDbl(segment) * (2.0 * cellHeight)) + y
+						Dim c As Double = segment * (2.0 * cellHeight) + y
 						Dim poly As New Polyline(7)
 
 						' Corners run counterclockwise in plane coordinates from the right vertex.
@@ -105,8 +103,8 @@ Namespace GridComponents
 						' The point is the cell centre, not a corner.
 						segmentPoints.Add(New GH_Point(plane.PointAt(x, c)))
 					Next
-					gridCells.AppendRange(segmentCurves, loopPath.AppendElement(lastLoop))
-					gridPoints.AppendRange(segmentPoints, loopPath.AppendElement(lastLoop))
+					gridCells.AppendRange(segmentCurves, loopPath.AppendElement(column))
+					gridPoints.AppendRange(segmentPoints, loopPath.AppendElement(column))
 				Next
 				DA.SetDataTree(0, gridCells)
 				DA.SetDataTree(1, gridPoints)

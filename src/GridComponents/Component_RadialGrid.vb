@@ -76,13 +76,11 @@ Namespace GridComponents
 				' index.
 				Dim loopPath As GH_Path = New GH_Path(DA.ParameterTargetPath(0))
 				loopPath = loopPath.AppendElement(DA.ParameterTargetIndex(0))
-				Dim lastLoop As Integer = -1
 				' Runs to Ex inclusive. The extra outermost pass adds node points at radius
 				' Ex*size, but its cells are discarded below.
-				For loop_ As Integer = 0 To Ex
-					lastLoop += 1
-					Dim lowerVerticeRadius As System.Double = CDbl(((loop_ + 0))) * size
-					Dim upperVerticeRadius As System.Double = CDbl(((loop_ + 1))) * size
+				For ring As Integer = 0 To Ex
+					Dim lowerVerticeRadius As Double = ring * size
+					Dim upperVerticeRadius As Double = (ring + 1) * size
 					Dim segmentCurves As New List(Of GH_Curve)()
 					Dim segmentPoints As New List(Of GH_Point)()
 					For segment As Integer = 0 To (Ey -1)
@@ -99,7 +97,7 @@ Namespace GridComponents
 						poly.Add(poly(0))
 						' The lower radius is 0 on this ring, so both inner corners sit at the
 						' origin. Removing the zero-length segment leaves a closed triangle.
-						If loop_ = 0 Then
+						If ring = 0 Then
 							poly.DeleteShortSegments(1.0E-32)
 						End If
 						segmentCurves.Add(New GH_Curve(New PolylineCurve(poly)))
@@ -109,10 +107,10 @@ Namespace GridComponents
 					Next
 					' Only the first Ex passes produce cells, so cell branches 0..Ex-1 pair with
 					' point branches 0..Ex-1, plus one extra point branch.
-					If loop_ < Ex Then
-						gridCells.AppendRange(segmentCurves, loopPath.AppendElement(lastLoop))
+					If ring < Ex Then
+						gridCells.AppendRange(segmentCurves, loopPath.AppendElement(ring))
 					End If
-					gridPoints.AppendRange(segmentPoints, loopPath.AppendElement(lastLoop))
+					gridPoints.AppendRange(segmentPoints, loopPath.AppendElement(ring))
 				Next
 				DA.SetDataTree(0, gridCells)
 				DA.SetDataTree(1, gridPoints)

@@ -76,11 +76,9 @@ Namespace GridComponents
 				' index.
 				Dim loopPath As GH_Path = New GH_Path(DA.ParameterTargetPath(0))
 				loopPath = loopPath.AppendElement(DA.ParameterTargetIndex(0))
-				Dim lastLoop As Integer = -1
-				For loop_ As Integer = 0 To (Ex -1)
-					lastLoop += 1
-					Dim lowerVerticeRadius As System.Double = CDbl(((loop_ + 0))) * size
-					Dim upperVerticeRadius As System.Double = CDbl(((loop_ + 1))) * size
+				For ring As Integer = 0 To Ex - 1
+					Dim lowerVerticeRadius As Double = ring * size
+					Dim upperVerticeRadius As Double = (ring + 1) * size
 					Dim segmentCurves As New List(Of GH_Curve)()
 					Dim segmentPoints As New List(Of GH_Point)()
 					For segment As Integer = 0 To (Ey -1)
@@ -96,7 +94,7 @@ Namespace GridComponents
 						poly.Add(poly(0))
 						' The lower radius is 0 on this ring, so both inner corners sit at the
 						' origin. Removing the zero-length segment leaves a closed triangle.
-						If loop_ = 0 Then
+						If ring = 0 Then
 							poly.DeleteShortSegments(1.0E-32)
 						End If
 						segmentCurves.Add(New GH_Curve(New PolylineCurve(poly)))
@@ -104,8 +102,8 @@ Namespace GridComponents
 						' innermost ring it is the origin for every cell.
 						segmentPoints.Add(New GH_Point(poly(0)))
 					Next
-					gridCells.AppendRange(segmentCurves, loopPath.AppendElement(lastLoop))
-					gridPoints.AppendRange(segmentPoints, loopPath.AppendElement(lastLoop))
+					gridCells.AppendRange(segmentCurves, loopPath.AppendElement(ring))
+					gridPoints.AppendRange(segmentPoints, loopPath.AppendElement(ring))
 				Next
 				DA.SetDataTree(0, gridCells)
 				DA.SetDataTree(1, gridPoints)

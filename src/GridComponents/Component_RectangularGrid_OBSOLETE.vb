@@ -81,14 +81,10 @@ Namespace GridComponents
             Dim loc_path As GH_Path = New GH_Path(DA.ParameterTargetPath(0))
             loc_path = loc_path.AppendElement(DA.ParameterTargetIndex(0))
 
-            Dim path_index As Integer = -1
-
             ' The bound is inclusive, giving nx+1 columns of points for nx columns of cells. With
             ' the defaults nx = 10 and ny = 5 this is 11 point branches of 6 points and 10 cell
             ' branches of 5 cells.
             For i As Integer = 0 To nx
-                path_index += 1
-
                 ' X and Y spacing are independent. With sizex = 1 and sizey = 2, cell (3, 2) spans
                 ' x 3..4 and y 4..6.
                 Dim curx0 As Double = i * sizex
@@ -122,10 +118,10 @@ Namespace GridComponents
 
                 Next
 
-                PointsStructure.AppendRange(PointsList, loc_path.AppendElement(path_index))
+                PointsStructure.AppendRange(PointsList, loc_path.AppendElement(i))
                 ' There is no cell branch for i = nx, so cell branch k and point branch k share a
                 ' path for every k < nx.
-                If i < nx Then CellStructure.AppendRange(CellList, loc_path.AppendElement(path_index))
+                If i < nx Then CellStructure.AppendRange(CellList, loc_path.AppendElement(i))
 
             Next
 

@@ -93,13 +93,9 @@ Namespace GridComponents
             Dim loc_path As GH_Path = New GH_Path(DA.ParameterTargetPath(0))
             loc_path = loc_path.AppendElement(DA.ParameterTargetIndex(0))
 
-            Dim path_index As Integer = -1
-
             ' The bound is inclusive, giving nx+1 columns of points for nx columns of cells. With
             ' nx = ny = 5 this is 6 point branches of 6 points and 5 cell branches of 5 cells.
             For i As Integer = 0 To nx
-                path_index += 1
-
                 Dim curx0 As Double = i * size
                 Dim curx1 As Double = curx0 + size
 
@@ -122,10 +118,10 @@ Namespace GridComponents
                     PointsList.Add(New GH_Point(basePlane.PointAt(curx0, cury0)))
                 Next
 
-                PointsStructure.AppendRange(PointsList, loc_path.AppendElement(path_index))
+                PointsStructure.AppendRange(PointsList, loc_path.AppendElement(i))
                 ' There is no cell branch for i = nx, so cell branch k and point branch k share a
                 ' path for every k < nx.
-                If i < nx Then CellStructure.AppendRange(CellList, loc_path.AppendElement(path_index))
+                If i < nx Then CellStructure.AppendRange(CellList, loc_path.AppendElement(i))
             Next
 
             DA.SetDataTree(0, CellStructure)

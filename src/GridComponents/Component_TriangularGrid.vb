@@ -63,7 +63,7 @@ Namespace GridComponents
 					Return
 				End If
 				' This is the row height, size*√3/2. Size 1 gives about 0.866.
-				Dim ey_ As Double = size * Math.Sqrt(0.75)
+				Dim rowHeight As Double = size * Math.Sqrt(0.75)
 				Dim gridCells As New GH_Structure(Of GH_Curve)()
 				Dim gridPoints As New GH_Structure(Of GH_Point)()
 				' Branches start with the input's target path plus this iteration's index, so
@@ -71,32 +71,30 @@ Namespace GridComponents
 				' index.
 				Dim loopPath As GH_Path = New GH_Path(DA.ParameterTargetPath(0))
 				loopPath = loopPath.AppendElement(DA.ParameterTargetIndex(0))
-				Dim lastLoop As Integer = -1
-				For loop_ As Integer = 0 To (Ex -1)
-					lastLoop += 1
+				For column As Integer = 0 To Ex - 1
 					' Columns advance by half an edge, so each triangle fits between two of
 					' opposite orientation. Size 2 puts column 1 at x 1 to 3.
-					Dim minX As Double = (0.5 * CDbl(loop_)) * size
+					Dim minX As Double = 0.5 * column * size
 					Dim maxX As Double = minX + size
 					Dim centerX As Double = 0.5 * (minX + maxX)
 					Dim segmentCurves As New List(Of GH_Curve)()
 					Dim segmentPoints As New List(Of GH_Point)()
 					For segment As Integer = 0 To (Ey -1)
-						Dim minY As Double = (CDbl(segment) * ey_)
-						Dim maxY As Double = minY + ey_
+						Dim minY As Double = segment * rowHeight
+						Dim maxY As Double = minY + rowHeight
 						Dim y As Double
 						Dim poly As New Polyline(4)
 						' The parity of column plus row picks the orientation in a checkerboard
 						' pattern. Cell (0,0) points up.
-						If (((loop_ + segment)) Mod 2) = 0 Then
+						If (column + segment) Mod 2 = 0 Then
 							'From base center up to vertex right
 							poly.Add(plane.PointAt(minX, minY))
 							poly.Add(plane.PointAt(maxX, minY))
 							poly.Add(plane.PointAt(centerX, maxY))
 							poly.Add(plane.PointAt(minX, minY))
 							' y sums the three corner heights and is divided by three below to
-							' give the centroid. For an upward cell that is minY + ey_/3, so size
-							' 1, row 0 gives about 0.289.
+							' give the centroid. For an upward cell that is minY + rowHeight/3, so
+							' size 1, row 0 gives about 0.289.
 							y = minY + minY + maxY
 						Else
 							'From base center up to vertex left
@@ -104,7 +102,7 @@ Namespace GridComponents
 							poly.Add(plane.PointAt(maxX, maxY))
 							poly.Add(plane.PointAt(minX, maxY))
 							poly.Add(plane.PointAt(centerX, minY))
-							' For a downward cell the centroid lies at minY + 2*ey_/3.
+							' For a downward cell the centroid lies at minY + 2*rowHeight/3.
 							y = minY + maxY + maxY
 						End If
 						segmentCurves.Add(New GH_Curve(New PolylineCurve(poly)))
@@ -112,8 +110,8 @@ Namespace GridComponents
 						' is symmetric about it.
 						segmentPoints.Add(New GH_Point(plane.PointAt(centerX, ((1.0 / 3.0) * y))))
 					Next
-					gridCells.AppendRange(segmentCurves, loopPath.AppendElement(lastLoop))
-					gridPoints.AppendRange(segmentPoints, loopPath.AppendElement(lastLoop))
+					gridCells.AppendRange(segmentCurves, loopPath.AppendElement(column))
+					gridPoints.AppendRange(segmentPoints, loopPath.AppendElement(column))
 				Next
 				DA.SetDataTree(0, gridCells)
 				DA.SetDataTree(1, gridPoints)
