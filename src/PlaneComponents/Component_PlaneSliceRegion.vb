@@ -87,7 +87,6 @@ Namespace PlaneComponents
             ' The scale starts at 10 and grows to the distance of the farthest crossing point. For
             ' example, crossings at distances 4 and 250 give a scale of 250.
             Dim scale As Double = 10
-            Dim focivec As New List(Of Point3d)()
             For i As Integer = 0 To intersections.Count - 2
                 For j As Integer = i + 1 To intersections.Count - 1
                     Dim ta As Double, tb As Double
@@ -100,7 +99,6 @@ Namespace PlaneComponents
                     Dim dist As Double = region_plane.Origin.DistanceTo(midpt)
                     If dist > BIG_SCALE Then Continue For
                     scale = Math.Max(scale, dist)
-                    focivec.Add(midpt)
                 Next
             Next
 

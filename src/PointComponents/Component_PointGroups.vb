@@ -82,7 +82,7 @@ Namespace PointComponents
       Next
 
       ' Create tree
-      Dim t3t As Node3Tree = nlsP.CreateTree(0.1, False, 25)
+      Dim tree As Node3Tree = nlsP.CreateTree(0.1, False, 25)
 
       ' Create groups
       Dim trimcount As Integer = 0
@@ -100,7 +100,7 @@ Namespace PointComponents
         nlsC.Append(node)
         nlsPtsOther.RemoveAt(i)
         ' Removed from the tree so later proximity searches cannot return it again.
-        t3t.Root.RemoveNode(nlsP, node)
+        tree.Root.RemoveNode(nlsP, node)
         trimcount += 1
 
         If nlsPtsOther.Count = 0 Then Exit While
@@ -114,7 +114,7 @@ Namespace PointComponents
 
           For j As Integer = 0 To nlsC.Count - 1
             Dim proximity As New Node3Proximity(nlsC(j), -1, nlsP.Count, 0.0, threshold)
-            t3t.SolveProximity(proximity)
+            tree.SolveProximity(proximity)
 
             If proximity.CurrentCount <> 0 Then
               Dim currentlist As New List(Of Integer)(proximity.IndexList)
@@ -126,7 +126,7 @@ Namespace PointComponents
                 Dim boundingNode As Node3 = nlsP(currentlist(n))
 
                 nlsPtsOther.Remove(boundingNode)
-                t3t.Root.RemoveNode(nlsP, boundingNode)
+                tree.Root.RemoveNode(nlsP, boundingNode)
                 nlsA.Append(boundingNode)
                 nlsGroup.Append(boundingNode)
               Next
@@ -141,7 +141,7 @@ Namespace PointComponents
           ' trimcount only rises once per seeded group, so the tree is trimmed after more than 25
           ' groups since the last trim.
           If trimcount > 25 Then
-            t3t.Root.TrimExcess()
+            tree.Root.TrimExcess()
             trimcount = 0
           End If
         End While
